@@ -1,0 +1,380 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+using System.Security;
+using System.Text;
+using Utility.CMath;
+
+/// <summary>
+/// P/Invoke entry points for the C runtime and the projection engine. Unmanaged code security
+/// checks are suppressed on every call.
+/// </summary>
+internal static class NativeMethods
+{
+    [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe int mbtowc(char* p0, sbyte* p1, uint p2);
+
+    [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe void* malloc(uint p0);
+
+    [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
+    public static extern int iswascii(ushort p0);
+
+    [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe int ade_projptforward(double* p0, double* p1);
+
+    [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe int ade_projsetwscode(char* p0);
+
+    [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe char* ade_projgetwscode();
+
+    [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe int ade_projsetdest(char* p0);
+
+    [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
+    public static extern unsafe int ade_projsetsrc(char* p0);
+}
+
+namespace Utility.CMath
+{
+    public class DmsValue
+    {
+        private int _iDegree;
+
+        private int _iMinute;
+
+        private double _dSecond;
+
+        public int Degree
+        {
+            get
+            {
+                return _iDegree;
+            }
+            set
+            {
+                _iDegree = value;
+            }
+        }
+
+        public int Minute
+        {
+            get
+            {
+                return _iMinute;
+            }
+            set
+            {
+                _iMinute = value;
+            }
+        }
+
+        public double Second
+        {
+            get
+            {
+                return _dSecond;
+            }
+            set
+            {
+                _dSecond = value;
+            }
+        }
+
+        public double Value
+        {
+            get
+            {
+                // Adds minutes and seconds to the degrees without regard to sign, so the result
+                // matches the parts only when all three share a sign; 10°30'0" gives 10.5.
+                return (double)_iMinute / 60.0 + (double)_iDegree + _dSecond / 3600.0;
+            }
+            set
+            {
+                // The 1E-08 nudge stops a value like 29.999999999 from truncating to 29 when it is
+                // meant to be 30. The cast truncates toward zero, so negative inputs keep their
+                // sign on the degrees.
+                int num = (int)(value + 1E-08);
+                _iDegree = num;
+                double num2 = value - (double)num;
+                // Same nudge for minutes; 10.5 gives fraction 0.5, 30 minutes and 0 seconds.
+                int num3 = (int)(num2 * 60.0 + 1E-08);
+                _iMinute = num3;
+                // Seconds come from what is left after whole minutes, so they can be slightly
+                // negative when the nudge rounded the minutes up.
+                _dSecond = (num2 - (double)num3 / 60.0) * 3600.0;
+            }
+        }
+
+        /// <summary>
+        /// Splits a decimal angle into degrees, minutes and seconds through the Value setter.
+        /// </summary>
+        public DmsValue(double value)
+        {
+            Value = value;
+        }
+
+        public DmsValue(int Degree, int Minute, double Second)
+        {
+            _iDegree = Degree;
+            _iMinute = Minute;
+            _dSecond = Second;
+        }
+
+        public DmsValue(string Degree, string Minute, string Second)
+        {
+        }
+
+        public DmsValue()
+        {
+        }
+    }
+
+    public class Vector3D
+    {
+        private double _dx;
+
+        private double _dy;
+
+        private double _dz;
+
+        public double X
+        {
+            get
+            {
+                return _dx;
+            }
+            set
+            {
+                _dx = value;
+            }
+        }
+
+        public double Y
+        {
+            get
+            {
+                return _dy;
+            }
+            set
+            {
+                _dy = value;
+            }
+        }
+
+        public double Z
+        {
+            get
+            {
+                return _dz;
+            }
+            set
+            {
+                _dz = value;
+            }
+        }
+
+        public Vector3D(double x, double y, double z)
+        {
+            _dx = x;
+            _dy = y;
+            _dz = z;
+        }
+
+        public Vector3D()
+        {
+        }
+    }
+}
+
+namespace CoordinateSystem
+{
+    /// <summary>
+    /// Carries an optional numeric error code from the projection engine; ErrorCode is 0 when a
+    /// constructor without errcode is used.
+    /// </summary>
+    public class ProjectionException : ApplicationException
+    {
+        private string _sMessage;
+
+        private Exception _innerException;
+
+        private int _iErrCode;
+
+        public int ErrorCode
+        {
+            get
+            {
+                return _iErrCode;
+            }
+        }
+
+        public ProjectionException(string message, Exception ex)
+        {
+            _sMessage = message;
+            _innerException = ex;
+        }
+
+        public ProjectionException(string message, int errcode, Exception ex)
+        {
+            _sMessage = message;
+            _innerException = ex;
+            _iErrCode = errcode;
+        }
+
+        public ProjectionException(string message, int errcode)
+        {
+            _sMessage = message;
+            _iErrCode = errcode;
+        }
+
+        public ProjectionException(string message)
+        {
+            _sMessage = message;
+        }
+    }
+}
+
+namespace CoordinateSystem.AutoCAD
+{
+    public partial class Projection : IProjection
+    {
+        private string _ws;
+
+        private string _src;
+
+        private string _dest;
+
+        private Encoding _unicodeEncoder;
+
+        private Encoding _asciiEncoder;
+
+        public virtual string SrcCSCode
+        {
+            get
+            {
+                return _src;
+            }
+        }
+
+        public virtual string DestCSCode
+        {
+            get
+            {
+                return _dest;
+            }
+        }
+
+        /// <summary>
+        /// Each read calls the engine again and caches the decoded code in _ws, so the cached copy
+        /// always matches the last read.
+        /// </summary>
+        public virtual unsafe string WorkSpaceCSCode
+        {
+            get
+            {
+                string result = default(string);
+                char* chr = NativeMethods.ade_projgetwscode();
+                result = _decode((char*)chr);
+                _ws = result;
+                return result;
+            }
+        }
+
+        public Projection()
+        {
+        }
+
+        /// <summary>
+        /// Turns a null-terminated two-byte-per-char string from the engine into a managed string.
+        /// The first character decides which path is taken, so an empty string, whose first char is
+        /// 0, goes down the first path.
+        /// </summary>
+        private unsafe string _decode(char* chr)
+        {
+            if (_asciiEncoder == null)
+            {
+                _asciiEncoder = new ASCIIEncoding();
+            }
+            // ASCII path: every UTF-16 unit keeps only its low byte, so the result is right only
+            // when all chars are ASCII.
+            if (NativeMethods.iswascii((ushort)(*(short*)chr)) != 0)
+            {
+                char* ptr = chr;
+                if (*(short*)ptr != 0)
+                {
+                    do
+                    {
+                        ptr = (char*)(2 + (nint)ptr);
+                    }
+                    while (*(short*)ptr != 0);
+                }
+                // The pointer difference is in bytes; shifting right by one gives the count of
+                // two-byte chars before the terminator.
+                int num = (int)((nint)ptr - (nint)chr) >> 1;
+                byte[] array = new byte[num];
+                int num2 = 0;
+                if (0 < num)
+                {
+                    do
+                    {
+                        array[num2] = (byte)(*(ushort*)(2 * num2 + (nint)chr));
+                        num2++;
+                    }
+                    while (num2 < num);
+                }
+                return _asciiEncoder.GetString(array);
+            }
+            // The four-byte buffer holds at most two chars, so the scan for a zero char that
+            // follows is bounded only by what mbtowc writes there.
+            char* ptr2 = (char*)NativeMethods.malloc(4u);
+            NativeMethods.mbtowc((char*)ptr2, (sbyte*)chr, 4u);
+            char* ptr3 = ptr2;
+            if (*(short*)ptr3 != 0)
+            {
+                do
+                {
+                    ptr3 = (char*)(2 + (nint)ptr3);
+                }
+                while (*(short*)ptr3 != 0);
+            }
+            int num3 = (int)((nint)ptr3 - (nint)ptr2) >> 1;
+            byte[] array2 = new byte[num3];
+            int num4 = 0;
+            if (0 < num3)
+            {
+                do
+                {
+                    // Keeps only the low byte of each char before decoding as UTF-16, which reads
+                    // those bytes in pairs.
+                    array2[num4] = (byte)(*(ushort*)(2 * num4 + (nint)ptr2));
+                    num4++;
+                }
+                while (num4 < num3);
+            }
+            if (_unicodeEncoder == null)
+            {
+                _unicodeEncoder = new UnicodeEncoding();
+            }
+            return _unicodeEncoder.GetString(array2);
+        }
+    }
+}
+
+namespace CoordinateSystem
+{
+    internal interface IProjection
+    {
+        string WorkSpaceCSCode { get; set; }
+
+        string DestCSCode { get; set; }
+
+        string SrcCSCode { get; set; }
+
+        /// <summary>
+        /// Projects one point from the source system to the destination system.
+        /// </summary>
+        Vector3D TransformsPointToDest(Vector3D src);
+    }
+}

@@ -1,0 +1,63 @@
+Public Class C3DCommon
+
+    Public Const c_sCurVer1 As String = "R18.0"      ' R18 のオートデスク製品のバージョン番号
+    Public Const c_sCurVer2 As String = "ACAD-8000"  ' R18 の図面バージョン番号
+    ''' <summary>
+    ''' This string is appended to the application ids below, giving for example
+    ''' "AeccXUiLand.AeccApplication.7.0".
+    ''' </summary>
+    Private Const c_sVer As String = ".7.0"          ' 出荷時点の Civil3D の製品バージョン（修正パッチを当ててもバージョンは変わりません）
+
+    ' Landのコントロールを作成する場合に必要
+    '  （但し、Autodesk.AECC.Interop.Landを参照している場合のみ）
+    Public Const c_sAeccApp As String = "AeccXUiLand.AeccApplication" & c_sVer
+
+    ' Roadwayのコントロールを作成する場合に必要
+    '  （但し、Autodesk.AECC.Interop.Roadway、及び、AECCDbMgd、AcMgdを参照している場合のみ）
+    Public Const c_sAeccRwApp As String = "AeccXUiRoadway.AeccRoadwayApplication" & c_sVer
+
+    ' SDFファイル読み書き用プロバイダ名
+    Public Const SDFProviderName As String = "OSGeo.SDF.3.4"
+End Class
+''' <summary>
+''' Point codes with their Japanese display names. Each c_X has a c_X_JP partner, so add or rename
+''' them in pairs.
+''' </summary>
+Public Class C3DCode
+
+    Public Const c_Top As String = "Top"
+    Public Const c_BaseAxisOffset As String = "BaseAxisOffset"
+    Public Const c_SH_In As String = "SH_In"
+    Public Const c_Lane As String = "Lane"
+    Public Const c_Hinge_Fill As String = "Hinge_Fill"
+    Public Const c_Hinge_Cut As String = "Hinge_Cut"
+    Public Const c_Bench_In As String = "Bench_In"
+    Public Const c_Bench_In_Fill As String = "Bench_In_Fill"
+    Public Const c_Bench_In_Cut As String = "Bench_In_Cut"
+    Public Const c_Bench_Out As String = "Bench_Out"
+    Public Const c_Bench_Out_Fill As String = "Bench_Out_Fill"
+    Public Const c_Bench_Out_Cut As String = "Bench_Out_Cut"
+    Public Const c_Daylight_Fill As String = "Daylight_Fill"
+    Public Const c_Daylight_Cut As String = "Daylight_Cut"
+    Public Const c_RW_In As String = "RW_In"
+
+    ''' <summary>
+    ''' Japanese names, listed in the same order as the codes above.
+    ''' </summary>
+    Public Const c_Top_JP As String = "トップ"
+    Public Const c_BaseAxisOffset_JP As String = "回転軸位置"
+    Public Const c_SH_In_JP As String = "内側路肩"
+    Public Const c_Lane_JP As String = "車線"
+    Public Const c_Hinge_Fill_JP As String = "法面開始ポイント_盛土"
+    Public Const c_Hinge_Cut_JP As String = "法面開始ポイント_切土"
+    Public Const c_Bench_In_JP As String = "小段_内側"
+    Public Const c_Bench_In_Fill_JP As String = "小段_内側_盛土"
+    Public Const c_Bench_In_Cut_JP As String = "小段_内側_切土"
+    Public Const c_Bench_Out_JP As String = "小段_外側"
+    Public Const c_Bench_Out_Fill_JP As String = "小段_外側_盛土"
+    Public Const c_Bench_Out_Cut_JP As String = "小段_外側_切土"
+    Public Const c_Daylight_Fill_JP As String = "法面_盛土"
+    Public Const c_Daylight_Cut_JP As String = "法面_切土"
+    Public Const c_RW_In_JP As String = "擁壁_内側"
+
+End Class
