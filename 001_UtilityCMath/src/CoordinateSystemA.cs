@@ -250,19 +250,35 @@ namespace CoordinateSystem.AutoCAD
 
         private Encoding _asciiEncoder;
 
-        public virtual string SrcCSCode
+        public virtual unsafe string SrcCSCode
         {
             get
             {
                 return _src;
             }
+            set
+            {
+                fixed (char* chr = value)
+                {
+                    _check(NativeMethods.ade_projsetsrc(chr), value);
+                }
+                _src = value;
+            }
         }
 
-        public virtual string DestCSCode
+        public virtual unsafe string DestCSCode
         {
             get
             {
                 return _dest;
+            }
+            set
+            {
+                fixed (char* chr = value)
+                {
+                    _check(NativeMethods.ade_projsetdest(chr), value);
+                }
+                _dest = value;
             }
         }
 
@@ -279,6 +295,14 @@ namespace CoordinateSystem.AutoCAD
                 result = _decode((char*)chr);
                 _ws = result;
                 return result;
+            }
+            set
+            {
+                fixed (char* chr = value)
+                {
+                    _check(NativeMethods.ade_projsetwscode(chr), value);
+                }
+                _ws = value;
             }
         }
 
