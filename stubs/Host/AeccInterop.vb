@@ -1,0 +1,249 @@
+' Stand-in for the host's Civil COM API, Autodesk.AECC.Interop.* (not the host's own code). The
+' Civil objects of the drawing (Autodesk.Civil.*) implement the interfaces below; the applications
+' are made by AcadApplication.GetInterfaceObject from their ProgId.
+Imports System.Runtime.InteropServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.Civil.Land.DatabaseServices
+
+Namespace Autodesk.AECC.Interop.Land
+    Public Enum AeccAlignmentEntityType
+        aeccTangent = 1
+        aeccArc = 2
+        aeccSpiral = 3
+        aeccSpiralCurveSpiralGroup = 8
+    End Enum
+
+    Public Interface AeccSite
+        ReadOnly Property Alignments As AeccAlignments
+    End Interface
+
+    Public Class AeccSites
+        Private ReadOnly _items As List(Of Site)
+
+        Friend Sub New(items As IEnumerable(Of Site))
+            _items = items.ToList()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _items.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Object) As AeccSite
+            Get
+                Return _items(CInt(index))
+            End Get
+        End Property
+    End Class
+
+    Public Class AeccAlignments
+        Private ReadOnly _items As List(Of Alignment)
+
+        Friend Sub New(items As IEnumerable(Of Alignment))
+            _items = items.ToList()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _items.Count
+            End Get
+        End Property
+
+        ''' <summary>By index, or by name (an unknown name raises a COMException).</summary>
+        Default Public ReadOnly Property Item(index As Object) As AeccAlignment
+            Get
+                If TypeOf index Is String Then
+                    Dim found = _items.FirstOrDefault(Function(a) a.Name = CStr(index))
+                    If found Is Nothing Then Throw New COMException("No alignment named " & CStr(index))
+                    Return found
+                End If
+                Return _items(CInt(index))
+            End Get
+        End Property
+    End Class
+
+    Public Interface AeccAlignment
+        Property Name As String
+        Property StartingStation As Double
+        ReadOnly Property LabelSet As AeccAlignmentLabelSet
+        ReadOnly Property Entities As AeccAlignmentEntities
+        Sub PointLocation(station As Double, offset As Double, ByRef easting As Double, ByRef northing As Double)
+    End Interface
+
+    Public Class AeccAlignmentLabelSet
+        Private ReadOnly _major, _minor As Double
+
+        Friend Sub New(major As Double, minor As Double)
+            _major = major
+            _minor = minor
+        End Sub
+
+        Public ReadOnly Property MajorStationLabelSet As AeccLabelMajorStationSet
+            Get
+                Return New AeccLabelMajorStationSet(_major)
+            End Get
+        End Property
+
+        Public ReadOnly Property MinorStationLabelSet As AeccLabelMinorStationSet
+            Get
+                Return New AeccLabelMinorStationSet(_minor)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The major station labels: one item when an increment is set, none otherwise.</summary>
+    Public Class AeccLabelMajorStationSet
+        Private ReadOnly _increment As Double
+
+        Friend Sub New(increment As Double)
+            _increment = increment
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return If(_increment > 0, 1, 0)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Object) As AeccLabelMajorStationSetItem
+            Get
+                If CInt(index) >= Count Then Throw New COMException("Index out of range")
+                Return New AeccLabelMajorStationSetItem With {.Increment = _increment}
+            End Get
+        End Property
+    End Class
+
+    Public Class AeccLabelMajorStationSetItem
+        Public Property Increment As Double
+    End Class
+
+    Public Class AeccLabelMinorStationSet
+        Private ReadOnly _increment As Double
+
+        Friend Sub New(increment As Double)
+            _increment = increment
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return If(_increment > 0, 1, 0)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Object) As AeccLabelMinorStationSetItem
+            Get
+                If CInt(index) >= Count Then Throw New COMException("Index out of range")
+                Return New AeccLabelMinorStationSetItem With {.Increment = _increment}
+            End Get
+        End Property
+    End Class
+
+    Public Class AeccLabelMinorStationSetItem
+        Public Property Increment As Double
+    End Class
+
+    Public Class AeccAlignmentEntities
+        Private ReadOnly _items As List(Of AlignmentEntity)
+
+        Friend Sub New(items As List(Of AlignmentEntity))
+            _items = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _items.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Object) As AeccAlignmentEntity
+            Get
+                Return _items(CInt(index))
+            End Get
+        End Property
+
+        ''' <summary>An unknown id raises a COMException.</summary>
+        Public Function EntityAtId(id As Integer) As AeccAlignmentEntity
+            Dim found = _items.FirstOrDefault(Function(e) e.EntityId = id)
+            If found Is Nothing Then Throw New COMException("No entity " & id)
+            Return found
+        End Function
+    End Class
+
+    Public Interface AeccAlignmentEntity
+        ReadOnly Property Id As Integer
+        ReadOnly Property EntityBefore As Integer
+        ReadOnly Property EntityAfter As Integer
+        ReadOnly Property Type As AeccAlignmentEntityType
+    End Interface
+
+    Public Interface AeccAlignmentTangent
+        Inherits AeccAlignmentEntity
+        ReadOnly Property StartingStation As Double
+        ReadOnly Property EndingStation As Double
+        ReadOnly Property Direction As Double
+        ReadOnly Property Length As Double
+    End Interface
+
+    Public Interface AeccAlignmentArc
+        Inherits AeccAlignmentEntity
+        ReadOnly Property StartingStation As Double
+        ReadOnly Property EndingStation As Double
+        ReadOnly Property StartDirection As Double
+        ReadOnly Property Radius As Double
+        ReadOnly Property Length As Double
+    End Interface
+
+    Public Interface AeccAlignmentSpiral
+        Inherits AeccAlignmentEntity
+        ReadOnly Property StartingStation As Double
+        ReadOnly Property EndingStation As Double
+        ReadOnly Property StartDirection As Double
+        ReadOnly Property RadiusIn As Double
+        ReadOnly Property RadiusOut As Double
+        ReadOnly Property A As Double
+        ReadOnly Property Length As Double
+        ReadOnly Property SpiralType As Integer
+    End Interface
+
+    Public Interface AeccAlignmentSCSGroup
+        Inherits AeccAlignmentEntity
+        ReadOnly Property SpiralIn As AeccAlignmentSpiral
+        ReadOnly Property Arc As AeccAlignmentArc
+        ReadOnly Property SpiralOut As AeccAlignmentSpiral
+    End Interface
+End Namespace
+
+Namespace Autodesk.AECC.Interop.UiLand
+    <ProgId("AeccXUiLand.AeccApplication.7.0")>
+    Public Class AeccApplication
+        Friend Sub New()
+        End Sub
+
+        Public ReadOnly Property ActiveDocument As AeccDocument
+            Get
+                Return New AeccDocument()
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The Civil COM view of the active document, over the one drawing.</summary>
+    Public Class AeccDocument
+        Inherits AutoCAD.Interop.AcadDocument
+
+        Friend Sub New()
+        End Sub
+
+        Public ReadOnly Property Sites As Land.AeccSites
+            Get
+                Return New Land.AeccSites(HostApplicationServices.WorkingDatabase.Objects.OfType(Of Site)())
+            End Get
+        End Property
+
+        Public ReadOnly Property AlignmentsSiteless As Land.AeccAlignments
+            Get
+                Return New Land.AeccAlignments(HostApplicationServices.WorkingDatabase.Objects.OfType(Of Alignment)().Where(Function(a) a.OwnerNumber = 0))
+            End Get
+        End Property
+    End Class
+End Namespace

@@ -1,0 +1,117 @@
+' Test helper shared by the VB parts' tests: runs the host stand-in's command line (acad.exe's Main)
+' as a user would, typing lines on standard input and acting in each dialog when it opens.
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Windows.Forms
+
+''' <summary>A dialog step: when an open form of this name (or class name) shows, act in it.</summary>
+Public Class DialogStep
+    Public ReadOnly FormName As String
+    Public ReadOnly Action As Action(Of Form)
+
+    Public Sub New(formName As String, action As Action(Of Form))
+        Me.FormName = formName
+        Me.Action = action
+    End Sub
+End Class
+
+Public Class HostRun
+    ''' <summary>What the command line wrote.</summary>
+    Public Output As String
+    ''' <summary>The copy of the drawing the run worked on (SAVE writes it).</summary>
+    Public Drawing As String
+
+    ''' <summary>
+    ''' Starts acad.exe on a copy of the drawing (Nothing for a new one) with the plug-in, types the
+    ''' lines, acts out the steps in order as their forms show, then types QUIT. A run that stalls for
+    ''' 30 seconds closes its forms and quits, and the test fails.
+    ''' </summary>
+    Public Shared Function Run(drawing As String, plugin As String, lines As String(), ParamArray steps() As DialogStep) As HostRun
+        Dim result As New HostRun()
+        result.Drawing = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        If drawing IsNot Nothing Then File.Copy(drawing, result.Drawing)
+        Dim input As New TypedInput()
+        For Each line In lines
+            input.Type(line)
+        Next
+        Dim nextStep = 0, stalled = False
+        Dim started = DateTime.Now
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   If nextStep < steps.Length Then
+                                       For Each f As Form In Application.OpenForms
+                                           If f.Visible AndAlso (f.Name = steps(nextStep).FormName OrElse f.GetType().Name = steps(nextStep).FormName) Then
+                                               ' Acts after this tick, so that the timer ticks on in the dialogs the action opens.
+                                               Dim act = steps(nextStep).Action, form = f
+                                               nextStep += 1
+                                               Dim last = nextStep = steps.Length
+                                               f.BeginInvoke(Sub()
+                                                                 act(form)
+                                                                 If last Then input.Type("QUIT")
+                                                             End Sub)
+                                               Return
+                                           End If
+                                       Next
+                                   End If
+                                   If (DateTime.Now - started).TotalSeconds > 30 AndAlso Not stalled Then
+                                       stalled = True
+                                       For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                           f.Dispose()
+                                       Next
+                                       input.Type("QUIT")
+                                   End If
+                               End Sub
+        If steps.Length = 0 Then input.Type("QUIT")
+        Dim oldIn = Console.In, oldOut = Console.Out
+        Dim output As New StringWriter()
+        Console.SetIn(input)
+        Console.SetOut(output)
+        current = input
+        Try
+            timer.Start()
+            AcadHost.CommandLine.Main(If(drawing Is Nothing, {plugin}, {result.Drawing, plugin}))
+        Finally
+            timer.Dispose()
+            Console.SetIn(oldIn)
+            Console.SetOut(oldOut)
+        End Try
+        result.Output = output.ToString()
+        Console.WriteLine(result.Output)
+        If stalled Then Throw New TimeoutException("the run stalled at step " & nextStep & ": " & result.Output)
+        Return result
+    End Function
+
+    Private Shared current As TypedInput
+
+    ''' <summary>Types lines for the prompts that the next click brings (call it in a step).</summary>
+    Public Shared Sub Type(ParamArray lines() As String)
+        For Each line In lines
+            current.Type(line)
+        Next
+    End Sub
+
+    ''' <summary>The control of a form by its name.</summary>
+    Public Shared Function Find(Of T As Control)(form As Form, name As String) As T
+        Return DirectCast(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>A file of the test's data, copied beside the test assembly.</summary>
+    Public Shared Function Data(name As String) As String
+        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
+    End Function
+
+    ''' <summary>Standard input that gives each typed line once it is typed.</summary>
+    Private Class TypedInput
+        Inherits TextReader
+
+        Private ReadOnly _lines As New BlockingCollection(Of String)
+
+        Public Sub Type(line As String)
+            _lines.Add(line)
+        End Sub
+
+        Public Overrides Function ReadLine() As String
+            Return _lines.Take()
+        End Function
+    End Class
+End Class
