@@ -113,7 +113,7 @@ Partial Public Class frmDmTree
         Try
             ' The tree has a single root, so its children are the group nodes that CHECK_TF tests
             ' by name.
-            Dim tNode As TreeNode = TrView.TopNode
+            Dim tNode As TreeNode = TrView.Nodes(0)
             With oDmInfo
                 .ReadReal = True
                 .optDM = fDmOpt
@@ -193,7 +193,7 @@ Partial Public Class frmDmTree
         Try
             ' Group check boxes play no part here. Every E1/E2/E5/E6/E7 element of each checked
             ' file is drawn.
-            For Each nod As TreeNode In TrView.TopNode.Nodes
+            For Each nod As TreeNode In TrView.Nodes(0).Nodes
                 ' A new CdmInfo is made for every node, checked or not. oDmInfo ends up holding
                 ' the last node's instance, which the layer option and FormClosing use.
                 oDmInfo = New CdmInfo

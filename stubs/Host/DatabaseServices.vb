@@ -3,6 +3,8 @@
 ' XmlSerializer over these classes. The COM API (Autodesk.AutoCAD.Interop) is a second view of the
 ' same objects: the classes here implement its interfaces.
 Imports System.Xml.Serialization
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Interop.Common
 Imports Autodesk.Civil.Land.DatabaseServices
 
 Namespace Autodesk.AutoCAD.DatabaseServices
@@ -92,7 +94,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Every object of the drawing, each written as an element named by its class.</summary>
         <XmlElement(GetType(BlockTable)), XmlElement(GetType(BlockTableRecord)),
          XmlElement(GetType(LayerTable)), XmlElement(GetType(LayerTableRecord)),
-         XmlElement(GetType(Site)), XmlElement(GetType(Alignment))>
+         XmlElement(GetType(Site)), XmlElement(GetType(Alignment)),
+         XmlElement(GetType(TextStyleTable)), XmlElement(GetType(TextStyleTableRecord)),
+         XmlElement(GetType(Line)), XmlElement(GetType(Polyline)), XmlElement(GetType(Polyline3d)),
+         XmlElement(GetType(BlockReference)), XmlElement(GetType(Circle)), XmlElement(GetType(DBPoint)),
+         XmlElement(GetType(DBText))>
         Public Objects As New List(Of DBObject)
 
         Private ReadOnly _byHandle As New Dictionary(Of Long, DBObject)
@@ -112,6 +118,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             db.Objects.ForEach(Sub(obj) obj.Database = db)
             db.BlockTableId = db.EnsureTable(Of BlockTable)(BlockTableRecord.ModelSpace)
             db.LayerTableId = db.EnsureTable(Of LayerTable)("0")
+            db.TextStyleTableId = db.EnsureTable(Of TextStyleTable)("Standard")
             Return db
         End Function
 
@@ -170,6 +177,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property LayerTableId As ObjectId
 
         <XmlIgnore>
+        Public Property TextStyleTableId As ObjectId
+
+        ''' <summary>The TEXTSIZE system variable, kept with the drawing.</summary>
+        <XmlAttribute("textsize"), ComponentModel.DefaultValue(2.5)>
+        Public Property Textsize As Double = 2.5
+
+        <XmlIgnore>
         Public ReadOnly Property TransactionManager As TransactionManager
             Get
                 Return New TransactionManager(Me)
@@ -191,6 +205,19 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function StartOpenCloseTransaction() As Transaction
             Return New OpenCloseTransaction(_db)
         End Function
+
+        ''' <summary>Opens the object in the top transaction, as Transaction.GetObject does.</summary>
+        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
+            Return New Transaction(_db).GetObject(id, mode)
+        End Function
+
+        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
+            Return GetObject(id, mode)
+        End Function
+
+        Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
+            If add Then _db.Add(obj)
+        End Sub
     End Class
 
     ''' <summary>Objects are changed in place; Commit and Abort only end the transaction.</summary>
@@ -271,6 +298,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
+        Public ReadOnly Property Id As ObjectId
+            Get
+                Return New ObjectId(Number)
+            End Get
+        End Property
+
         Public ReadOnly Property OwnerId As ObjectId
             Get
                 Return New ObjectId(OwnerNumber)
@@ -294,11 +327,27 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Class
 
+    ''' <summary>An entity; through COM it is an AcadEntity.</summary>
     Public MustInherit Class Entity
         Inherits DBObject
+        Implements AcadEntity
 
         <XmlAttribute("layer"), ComponentModel.DefaultValue("0")>
-        Public Property Layer As String = "0"
+        Public Property Layer As String = "0" Implements AcadEntity.Layer
+
+        ''' <summary>An AutoCAD Color Index number; 256 is ByLayer, 0 ByBlock.</summary>
+        <XmlAttribute("color"), ComponentModel.DefaultValue(256)>
+        Public Property ColorIndex As Integer = 256
+
+        <XmlIgnore>
+        Public Property TrueColor As AcadAcCmColor Implements AcadEntity.TrueColor
+            Get
+                Return New AcadAcCmColor With {.ColorIndex = CType(ColorIndex, AcColor)}
+            End Get
+            Set(value As AcadAcCmColor)
+                ColorIndex = value.ColorIndex
+            End Set
+        End Property
     End Class
 
     ''' <summary>A named record of a symbol table; the table owns it.</summary>
@@ -388,5 +437,164 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class LayerTableRecord
         Inherits SymbolTableRecord
+
+        Public Property Color As Colors.Color
+    End Class
+
+    Public Class TextStyleTable
+        Inherits SymbolTable
+
+        Friend Overrides Function NewRecord(name As String) As SymbolTableRecord
+            Return New TextStyleTableRecord With {.Name = name, .FileName = "txt"}
+        End Function
+    End Class
+
+    ''' <summary>A text style: its font file, big font file and whether it writes vertically.</summary>
+    Public Class TextStyleTableRecord
+        Inherits SymbolTableRecord
+
+        <XmlAttribute("font")>
+        Public Property FileName As String
+        <XmlAttribute("bigFont"), ComponentModel.DefaultValue("")>
+        Public Property BigFontFileName As String = ""
+        <XmlAttribute("vertical"), ComponentModel.DefaultValue(False)>
+        Public Property IsVertical As Boolean
+    End Class
+End Namespace
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+    Public Class Line
+        Inherits Entity
+        Implements AcadLine
+
+        Public Property StartPoint As Point3d
+        Public Property EndPoint As Point3d
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(pointer1 As Point3d, pointer2 As Point3d)
+            StartPoint = pointer1
+            EndPoint = pointer2
+        End Sub
+    End Class
+
+    ''' <summary>A light polyline: 2D vertices at one elevation.</summary>
+    Public Class Polyline
+        Inherits Entity
+
+        <XmlElement("Vertex")>
+        Public Vertices As New List(Of Point2d)
+        <XmlAttribute("closed"), ComponentModel.DefaultValue(False)>
+        Public Property Closed As Boolean
+        <XmlAttribute("elevation"), ComponentModel.DefaultValue(0.0)>
+        Public Property Elevation As Double
+
+        Public Sub AddVertexAt(index As Integer, pt As Point2d, bulge As Double, startWidth As Double, endWidth As Double)
+            Vertices.Insert(index, pt)
+        End Sub
+    End Class
+
+    Public Enum Poly3dType
+        SimplePoly = 0
+        QuadSplinePoly = 1
+        CubicSplinePoly = 2
+    End Enum
+
+    Public Class Polyline3d
+        Inherits Entity
+
+        <XmlElement("Vertex")>
+        Public Vertices As New List(Of Point3d)
+        <XmlAttribute("closed"), ComponentModel.DefaultValue(False)>
+        Public Property Closed As Boolean
+        <XmlAttribute("type"), ComponentModel.DefaultValue(Poly3dType.SimplePoly)>
+        Public Property PolyType As Poly3dType
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(type As Poly3dType, vertices As Point3dCollection, closed As Boolean)
+            PolyType = type
+            Me.Vertices.AddRange(vertices)
+            Me.Closed = closed
+        End Sub
+    End Class
+
+    ''' <summary>An insert of the block named Name.</summary>
+    Public Class BlockReference
+        Inherits Entity
+        Implements AcadBlockReference
+
+        <XmlAttribute("name")>
+        Public Property Name As String
+        Public Property Position As Point3d
+        Public Property ScaleFactors As New Scale3d(1, 1, 1)
+        <XmlAttribute("rotation"), ComponentModel.DefaultValue(0.0)>
+        Public Property Rotation As Double
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(position As Point3d, blockTableRecord As ObjectId)
+            Me.Position = position
+            Name = DirectCast(HostApplicationServices.WorkingDatabase.Find(blockTableRecord.Number), BlockTableRecord).Name
+        End Sub
+    End Class
+
+    Public Class Circle
+        Inherits Entity
+        Implements AcadCircle
+
+        Public Property Center As Point3d
+        <XmlAttribute("radius")>
+        Public Property Radius As Double
+    End Class
+
+    Public Class DBPoint
+        Inherits Entity
+        Implements AcadPoint
+
+        Public Property Position As Point3d
+    End Class
+
+    ''' <summary>
+    ''' A line of text at Position; with an alignment other than left, AlignmentPoint is where it
+    ''' is aligned. Rotation is in radians.
+    ''' </summary>
+    Public Class DBText
+        Inherits Entity
+        Implements AcadText
+
+        <XmlAttribute("text")>
+        Public Property TextString As String
+        Public Property Position As Point3d
+        Public Property AlignmentPoint As Point3d
+        <XmlAttribute("height")>
+        Public Property Height As Double
+        <XmlAttribute("rotation"), ComponentModel.DefaultValue(0.0)>
+        Public Property Rotation As Double
+        <XmlAttribute("style"), ComponentModel.DefaultValue("Standard")>
+        Public Property StyleName As String = "Standard" Implements AcadText.StyleName
+        <XmlAttribute("alignment"), ComponentModel.DefaultValue(AcAlignment.acAlignmentLeft)>
+        Public Property Alignment As AcAlignment Implements AcadText.Alignment
+
+        <XmlIgnore>
+        Public Property TextAlignmentPoint As Object Implements AcadText.TextAlignmentPoint
+            Get
+                Return ComPoint.ToArray(AlignmentPoint)
+            End Get
+            Set(value As Object)
+                AlignmentPoint = ComPoint.ToPoint3d(value)
+            End Set
+        End Property
+
+        ''' <summary>Turns the text about the base point: its points move round it and Rotation grows.</summary>
+        Public Sub Rotate(basePoint As Object, rotationAngle As Double) Implements AcadText.Rotate
+            Dim b = ComPoint.ToPoint3d(basePoint)
+            Position = ComPoint.RotateAbout(Position, b, rotationAngle)
+            AlignmentPoint = ComPoint.RotateAbout(AlignmentPoint, b, rotationAngle)
+            Rotation += rotationAngle
+        End Sub
     End Class
 End Namespace

@@ -15,6 +15,10 @@ Namespace Autodesk.AutoCAD.Runtime
             _globalName = globalName
         End Sub
 
+        Public Sub New(groupName As String, globalName As String, flags As CommandFlags)
+            _globalName = globalName
+        End Sub
+
         Public ReadOnly Property GlobalName As String
             Get
                 Return _globalName

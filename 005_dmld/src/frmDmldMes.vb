@@ -1,0 +1,3 @@
+Public Class frmDmldMes
+
+End Class
