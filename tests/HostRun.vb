@@ -39,19 +39,19 @@ Public Class HostRun
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    If nextStep < steps.Length Then
-                                       For Each f As Form In Application.OpenForms
-                                           If f.Visible AndAlso (f.Name = steps(nextStep).FormName OrElse f.GetType().Name = steps(nextStep).FormName) Then
-                                               ' Acts after this tick, so that the timer ticks on in the dialogs the action opens.
-                                               Dim act = steps(nextStep).Action, form = f
-                                               nextStep += 1
-                                               Dim last = nextStep = steps.Length
-                                               f.BeginInvoke(Sub()
-                                                                 act(form)
-                                                                 If last Then input.Type("QUIT")
-                                                             End Sub)
-                                               Return
-                                           End If
-                                       Next
+                                       ' Only the last form shown acts: a form under an open dialog waits for it to close.
+                                       Dim f = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
+                                       If f IsNot Nothing AndAlso (f.Name = steps(nextStep).FormName OrElse f.GetType().Name = steps(nextStep).FormName) Then
+                                           ' Acts after this tick, so that the timer ticks on in the dialogs the action opens.
+                                           Dim act = steps(nextStep).Action, form = f
+                                           nextStep += 1
+                                           Dim last = nextStep = steps.Length
+                                           f.BeginInvoke(Sub()
+                                                             act(form)
+                                                             If last Then input.Type("QUIT")
+                                                         End Sub)
+                                           Return
+                                       End If
                                    End If
                                    If (DateTime.Now - started).TotalSeconds > 30 AndAlso Not stalled Then
                                        stalled = True
