@@ -35,28 +35,34 @@ Public Class HostRun
             input.Type(line)
         Next
         Dim nextStep = 0, stalled = False
+        Dim dialogs As New HashSet(Of Form)
         Dim started = DateTime.Now
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   If nextStep < steps.Length Then
-                                       ' Only the last form shown acts: a form under an open dialog waits for it to close.
-                                       Dim f = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
-                                       If f IsNot Nothing AndAlso (f.Name = steps(nextStep).FormName OrElse f.GetType().Name = steps(nextStep).FormName) Then
-                                           ' Acts after this tick, so that the timer ticks on in the dialogs the action opens.
-                                           Dim act = steps(nextStep).Action, form = f
-                                           nextStep += 1
-                                           Dim last = nextStep = steps.Length
-                                           f.BeginInvoke(Sub()
-                                                             act(form)
-                                                             If last Then input.Type("QUIT")
-                                                         End Sub)
-                                           Return
-                                       End If
+                                   ' A dialog that is still modal but hidden or no longer open is closing: wait until its ShowDialog returns.
+                                   Dim open = Application.OpenForms.Cast(Of Form)().ToList()
+                                   dialogs.UnionWith(open.Where(Function(x) x.Modal))
+                                   dialogs.RemoveWhere(Function(x) Not x.Modal)
+                                   Dim closing = dialogs.Any(Function(x) Not x.Visible OrElse Not open.Contains(x))
+                                   ' Only the last form shown acts: a form under an open dialog waits for it to close.
+                                   Dim f = open.LastOrDefault(Function(x) x.Visible)
+                                   If nextStep < steps.Length AndAlso Not closing AndAlso f IsNot Nothing AndAlso
+                                      (f.Name = steps(nextStep).FormName OrElse f.GetType().Name = steps(nextStep).FormName) Then
+                                       ' Acts after this tick, so that the timer ticks on in the dialogs the action opens.
+                                       Dim act = steps(nextStep).Action, form = f
+                                       nextStep += 1
+                                       Dim last = nextStep = steps.Length
+                                       f.BeginInvoke(Sub()
+                                                         act(form)
+                                                         If last Then input.Type("QUIT")
+                                                     End Sub)
+                                       Return
                                    End If
                                    If (DateTime.Now - started).TotalSeconds > 30 AndAlso Not stalled Then
                                        stalled = True
-                                       For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                           f.Dispose()
+                                       ' Closes the open dialogs from the top down, which ends their ShowDialog calls.
+                                       For Each d In open.Where(Function(x) x.Modal).Reverse()
+                                           d.Close()
                                        Next
                                        input.Type("QUIT")
                                    End If

@@ -202,6 +202,8 @@ Public Class DmLoaderTests
                                                               Dim tree = HostRun.Find(Of TreeView)(f, "TrView")
                                                               files = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).OrderBy(Function(n) n).ToArray()
                                                               tree.Nodes(0).Checked = True
+                                                              tree.Height = 20
+                                                              tree.TopNode = tree.Nodes(0).Nodes(1)
                                                               HostRun.Find(Of Button)(f, "btn読込").PerformClick()
                                                           End Sub),
                               New DialogStep("MessageBoxForm", Sub(f)
@@ -242,6 +244,8 @@ Public Class DmLoaderTests
         Dim offered As String() = Nothing
         Dim drawing = Load(Sample, Nothing, Menu(1, 1),
                            New DialogStep("frmListView", Sub(f)
+                                                             ' Xvfb has no window manager to activate the dialog, which fills its list on Activated.
+                                                             GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                                                              Dim combo = HostRun.Find(Of ComboBox)(f, "cmbLayList")
                                                              offered = combo.Items.Cast(Of String)().ToArray()
                                                              HostRun.Find(Of RadioButton)(f, "rgpLayerList").Checked = True
