@@ -95,6 +95,27 @@ Public Class HostRun
         Return DirectCast(form.Controls.Find(name, True).Single(), T)
     End Function
 
+    ''' <summary>In an open or save file dialog (Mono's DialogForm): types the path, then Open or Save.</summary>
+    Public Shared Sub ChooseFile(dialog As Form, path As String)
+        Dim controls = AllControls(dialog).ToList()
+        controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        controls.OfType(Of Button)().Single(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+    End Sub
+
+    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In AllControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm); its Text is the caption.</summary>
+    Public Shared Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+    End Function
+
     ''' <summary>A file of the test's data, copied beside the test assembly.</summary>
     Public Shared Function Data(name As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)

@@ -42,7 +42,7 @@ Public Module Connection
            If String.Compare(fileInfo.Extension, ".sdf", True) <> 0 Then
                Throw New InvalidOperationException("Only SDF files are supported.")
            End If
-           Dim featureSourceXml As String = CreateSdfFeatureSourceDefinition(fileInfo.FullName, sw)
+           Dim featureSourceXml As String = CreateSdfFeatureSourceDefinition(libraryPath + dataFileRelativePath, sw)
            Dim featureSourceId As New MgResourceIdentifier( _
                PopulateFeatureSourceName(dataFileRelativePath))
            'Save the feature source id
@@ -81,7 +81,7 @@ Public Module Connection
                readonlyParam.Value = sw.ToString
                Dim fileParam As New NameValuePairType
                fileParam.Name = "File"
-               fileParam.Value = fileInfo.FullName
+               fileParam.Value = fileName
                fs.Parameter = New NameValuePairType() {fileParam, readonlyParam}
            Else
                Debugger.Break()
@@ -299,7 +299,7 @@ Public Module Connection
            gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0) = New GridColorRuleType()
            gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0).LegendLabel = ""
            gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0).Color = New GridColorType()
-           gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0).Color.ItemElementName = LayerDefinition.ItemChoiceType.Band
+           gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0).Color.ItemElementName = ItemChoiceType.Band
            gridLayerDefinition.GridScaleRange(0).ColorStyle.ColorRule(0).Color.Item = "1"
            gridLayerDefinition.GridScaleRange(0).RebuildFactor = 1.0#
 

@@ -11,6 +11,7 @@ Public Class Com
         strVer = Set_BaseMap.GetGboringreg(Set_BaseMap.enumRegMode.CurVer1)
         '2012/2/22 コマンド名変更 BaseMap Connect for CC → GBoringConv
         If strVer = "R18.0" Then
+            Set_BaseMap.IsCivil3D = Set_BaseMap.GetSettingsDrawing() IsNot Nothing
             Dim dlg As New Dialog1
             Set_BaseMap.ShowModelessDialog(dlg)
         Else

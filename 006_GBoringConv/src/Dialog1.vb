@@ -11,9 +11,9 @@ Imports OSGeo.FDO.Geometry
 Imports Autodesk.Gis.Map.Platform
 
 Public Class Dialog1
-    Public Const XmlIndexFile = "INDEX_D.xml"
-    Public Const XmlBoringFile = "BORING\BORING.xml"
-    Public Const XmlPicFile = "BORING\PIC\COREPIC.xml"
+    Public Const XmlIndexFile = "INDEX_D.XML"
+    Public Const XmlBoringFile = "BORING\BORING.XML"
+    Public Const XmlPicFile = "BORING\PIC\COREPIC.XML"
     Public Const SdfFile = "FDO_"
     Public Const SchemaName = "スキーマ"
     Public Const ClassName1 = "ボーリング情報"
@@ -127,9 +127,9 @@ Public Class Dialog1
 
         Call ClearCell(DataGridView1)
         DataGridView1.RowCount = 5
-        If Not (SdfFileName Is Nothing) Then
-            If UBound(SdfFileName) > 4 Then
-                DataGridView1.RowCount = UBound(SdfFileName) + 1
+        If Not (SDFList Is Nothing) Then
+            If SDFList.Count > 5 Then
+                DataGridView1.RowCount = SDFList.Count
             End If
         End If
 
@@ -1049,7 +1049,6 @@ Public Class Dialog1
             Dim tmp_sdf1 As String
             bReturn = False
             fInfo = New System.IO.FileInfo(sdfFilePath)
-            sdfFilePath = fInfo.FullName
 
             ' プロバイダー取得
             Dim sProvider As String = "OSGeo.SDF.3.4"

@@ -245,5 +245,7 @@ Namespace Autodesk.AECC.Interop.UiLand
                 Return New Land.AeccAlignments(HostApplicationServices.WorkingDatabase.Objects.OfType(Of Alignment)().Where(Function(a) a.OwnerNumber = 0))
             End Get
         End Property
+
+        Public ReadOnly Property Settings As New Land.AeccSettingsRoot()
     End Class
 End Namespace

@@ -7,6 +7,7 @@ Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.Gis.Map
 Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
 
 Namespace AcadHost
@@ -32,6 +33,10 @@ Namespace AcadHost
             Commands.Clear() : Instances.Clear() : Extensions.Clear() : Pending.Clear() : HostCommands.Clear()
             HostCommands("QUIT") = AddressOf Quit
             HostCommands("SAVE") = Sub() AcApp.DocumentManager.MdiActiveDocument.Save()
+            HostCommands("SELECT") = AddressOf SelectObjects
+            HostCommands("CONTEXTMENU") = AddressOf ContextMenu
+            HostCommands("ADESETCRDSYS") = AddressOf SetCoordinateSystem
+            HostCommands("IMPORTGEDATA") = Sub() Console.WriteLine("Google Earth に接続できません。")
             Dim drawing As String = Nothing
             For Each arg In args
                 If arg.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) Then drawing = arg
@@ -105,17 +110,25 @@ Namespace AcadHost
             Pending.Enqueue(line)
         End Sub
 
+        ''' <summary>
+        ''' Runs a command; the document raises CommandWillStart before it and CommandEnded after
+        ''' it (CommandFailed when it throws), with its upper-case name.
+        ''' </summary>
         Private Sub Execute(line As String)
             Dim name = line.Trim().TrimStart("_"c, "."c)
             If name = "" Then Return
             Console.WriteLine("コマンド: " & name)
             Dim hostCommand As Action = Nothing
             Dim method As MethodInfo = Nothing
+            Dim doc = AcApp.DocumentManager.MdiActiveDocument
+            Dim globalName = name.ToUpperInvariant()
             Running = True
             Try
-                If HostCommands.TryGetValue(name.ToUpperInvariant(), hostCommand) Then
+                If HostCommands.TryGetValue(globalName, hostCommand) Then
+                    doc.OnCommandWillStart(globalName)
                     hostCommand()
                 ElseIf Commands.TryGetValue(name, method) Then
+                    doc.OnCommandWillStart(globalName)
                     Dim target As Object = Nothing
                     If Not method.IsStatic AndAlso Not Instances.TryGetValue(method.DeclaringType, target) Then
                         target = Activator.CreateInstance(method.DeclaringType)
@@ -123,13 +136,79 @@ Namespace AcadHost
                     End If
                     method.Invoke(target, Nothing)
                 Else
-                    Console.WriteLine("不明なコマンド """ & name.ToUpperInvariant() & """。")
+                    Console.WriteLine("不明なコマンド """ & globalName & """。")
+                    Return
                 End If
+                doc.OnCommandEnded(globalName)
             Catch ex As TargetInvocationException
                 Console.WriteLine("例外: " & ex.InnerException.ToString())
+                doc.OnCommandFailed(globalName)
             Finally
                 Running = False
             End Try
+        End Sub
+
+        ''' <summary>SELECT: the objects typed become the pick-first set.</summary>
+        Private Sub SelectObjects()
+            Dim found = ReadSelection("オブジェクトを選択: ")
+            If found Is Nothing Then Return
+            Dim pickFirst = AcApp.DocumentManager.MdiActiveDocument.Editor.PickFirst
+            pickFirst.Clear()
+            pickFirst.AddRange(found.Select(Function(o) o.ObjectId))
+            Console.WriteLine(found.Count & " 個を選択しました。")
+        End Sub
+
+        ''' <summary>
+        ''' CONTEXTMENU: raises Popup of the object context menus whose class every object of the
+        ''' pick-first set is of, lists their visible items (the enabled ones numbered, a disabled
+        ''' one with its sub-items closed) and runs the Click of the number typed.
+        ''' </summary>
+        Private Sub ContextMenu()
+            Dim db = HostApplicationServices.WorkingDatabase
+            Dim objects = AcApp.DocumentManager.MdiActiveDocument.Editor.PickFirst.Select(Function(id) db.Find(id.Number)).ToList()
+            Dim numbered As New List(Of Autodesk.AutoCAD.Windows.MenuItem)
+            For Each menu In AcApp.ObjectMenus.ToList()
+                If objects.Count = 0 OrElse Not objects.All(Function(o) menu.Key.Type.IsInstanceOfType(o)) Then Continue For
+                menu.Value.OnPopup()
+                ListItems(menu.Value.MenuItems, "", numbered)
+            Next
+            If numbered.Count = 0 Then
+                Console.WriteLine("選べるメニュー項目はありません。")
+                Return
+            End If
+            Dim line = ReadLine("番号: ")
+            Dim n As Integer
+            If line IsNot Nothing AndAlso Integer.TryParse(line, n) AndAlso n >= 1 AndAlso n <= numbered.Count Then numbered(n - 1).PerformClick()
+        End Sub
+
+        Private Sub ListItems(items As List(Of Autodesk.AutoCAD.Windows.MenuItem), indent As String, numbered As List(Of Autodesk.AutoCAD.Windows.MenuItem))
+            For Each item In items.Where(Function(m) m.Visible AndAlso m.Text <> "")
+                If Not item.Enabled Then
+                    Console.WriteLine(indent & "-  " & item.Text)
+                ElseIf item.MenuItems.Count > 0 Then
+                    Console.WriteLine(indent & item.Text)
+                    ListItems(item.MenuItems, indent & "  ", numbered)
+                Else
+                    numbered.Add(item)
+                    Console.WriteLine(indent & numbered.Count & ". " & item.Text)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>ADESETCRDSYS: asks for a coordinate system code and makes it the workspace's.</summary>
+        Private Sub SetCoordinateSystem()
+            Dim project = HostMapApplicationServices.Application.ActiveProject
+            Console.WriteLine("現在の座標系: " & project.Projection)
+            Do
+                Dim code = ReadLine("座標系コード: ")
+                If code Is Nothing Then Return
+                Try
+                    project.Projection = code
+                    Return
+                Catch ex As MapException
+                    Console.WriteLine("座標系コードが正しくありません。")
+                End Try
+            Loop
         End Sub
 
         Private Sub Quit()

@@ -70,6 +70,30 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Structure
 
+    Public Delegate Sub ObjectEventHandler(sender As Object, e As ObjectEventArgs)
+    Public Delegate Sub ObjectErasedEventHandler(sender As Object, e As ObjectErasedEventArgs)
+
+    Public Class ObjectEventArgs
+        Inherits EventArgs
+
+        Public ReadOnly Property DBObject As DBObject
+
+        Friend Sub New(obj As DBObject)
+            DBObject = obj
+        End Sub
+    End Class
+
+    Public Class ObjectErasedEventArgs
+        Inherits ObjectEventArgs
+
+        Public ReadOnly Property Erased As Boolean
+
+        Friend Sub New(obj As DBObject, erased As Boolean)
+            MyBase.New(obj)
+            Me.Erased = erased
+        End Sub
+    End Class
+
     Public Class ObjectIdCollection
         Inherits System.Collections.ObjectModel.Collection(Of ObjectId)
     End Class
@@ -92,7 +116,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Every object of the drawing, each written as an element named by its class.</summary>
         <XmlElement(GetType(BlockTable)), XmlElement(GetType(BlockTableRecord)),
          XmlElement(GetType(LayerTable)), XmlElement(GetType(LayerTableRecord)),
-         XmlElement(GetType(Site)), XmlElement(GetType(Alignment))>
+         XmlElement(GetType(Site)), XmlElement(GetType(Alignment)),
+         XmlElement(GetType(Autodesk.Civil.Settings.SettingsDrawing)),
+         XmlElement(GetType(Autodesk.Gis.Map.Platform.FeatureEntity))>
         Public Objects As New List(Of DBObject)
 
         Private ReadOnly _byHandle As New Dictionary(Of Long, DBObject)
@@ -141,6 +167,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Objects.Add(obj)
                 _byHandle(obj.Number) = obj
                 obj.Database = Me
+                RaiseEvent ObjectAppended(Me, New ObjectEventArgs(obj))
             End If
             Return obj.ObjectId
         End Function
@@ -148,7 +175,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Sub Remove(obj As DBObject)
             Objects.Remove(obj)
             _byHandle.Remove(obj.Number)
+            RaiseEvent ObjectErased(Me, New ObjectErasedEventArgs(obj, True))
         End Sub
+
+        Public Event ObjectAppended As ObjectEventHandler
+        Public Event ObjectErased As ObjectErasedEventHandler
 
         Friend Function Find(number As Long) As DBObject
             Dim obj As DBObject = Nothing

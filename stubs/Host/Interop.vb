@@ -15,6 +15,8 @@ Namespace Autodesk.AutoCAD.Interop
             End Get
         End Property
 
+        Public ReadOnly Property Preferences As New AcadPreferences()
+
         ''' <summary>
         ''' Makes the object whose class carries the ProgId; an unknown ProgId raises a
         ''' COMException as the host does.
@@ -40,6 +42,56 @@ Namespace Autodesk.AutoCAD.Interop
                 Return New AcadUtility()
             End Get
         End Property
+
+        Public ReadOnly Property Application As AcadApplication
+            Get
+                Return CType(AcApp.AcadApplication, AcadApplication)
+            End Get
+        End Property
+
+        ''' <summary>Redraws: the map's features are shown anew.</summary>
+        Public Sub Regen(which As Common.AcRegenType)
+            Gis.Map.Platform.AcMapMap.GetCurrentMap().ShowFeatures()
+        End Sub
+    End Class
+
+    Public Class AcadPreferences
+        Public ReadOnly Property Files As New AcadPreferencesFiles()
+
+        Friend Sub New()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The host's folders, in the host's form (backslashes; MONO_IOMAP maps them): its support
+    ''' folder is Support beside acad.exe, made at start.
+    ''' </summary>
+    Public Class AcadPreferencesFiles
+        Private ReadOnly _support As String
+
+        Friend Sub New()
+            Dim folder = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(AcadPreferencesFiles).Assembly.Location), "Support")
+            IO.Directory.CreateDirectory(folder)
+            _support = folder.Replace("/"c, "\"c)
+        End Sub
+
+        Public ReadOnly Property SupportPath As String
+            Get
+                Return _support
+            End Get
+        End Property
+
+        Public ReadOnly Property ToolPalettePath As String
+            Get
+                Return _support & "\ToolPalette"
+            End Get
+        End Property
+
+        Public ReadOnly Property CustomIconPath As String
+            Get
+                Return _support & "\Icons"
+            End Get
+        End Property
     End Class
 
     Public Class AcadUtility
@@ -53,6 +105,11 @@ Namespace Autodesk.AutoCAD.Interop
 End Namespace
 
 Namespace Autodesk.AutoCAD.Interop.Common
+    Public Enum AcRegenType
+        acActiveViewport = 0
+        acAllViewports = 1
+    End Enum
+
     Public Enum AcAngleUnits
         acDegrees = 0
         acDegreeMinuteSeconds = 1

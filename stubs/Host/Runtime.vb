@@ -101,4 +101,34 @@ Namespace Autodesk.AutoCAD.Runtime
             Return text
         End Function
     End Class
+
+    Public NotInheritable Class SystemObjects
+        Private Sub New()
+        End Sub
+
+        Public Shared ReadOnly Property DynamicLinker As New DynamicLinker()
+    End Class
+
+    Public Class DynamicLinker
+        Friend Sub New()
+        End Sub
+
+        ''' <summary>The registry key of the product the host stands for: release R18.0, ACAD-8000.</summary>
+        Public ReadOnly Property ProductKey As String = "Software\Autodesk\AutoCAD\R18.0\ACAD-8000"
+    End Class
+
+    ''' <summary>The run-time class of a .NET type.</summary>
+    Public Class RXClass
+        Friend ReadOnly Type As Type
+
+        Friend Sub New(type As Type)
+            Me.Type = type
+        End Sub
+    End Class
+
+    Public MustInherit Class RXObject
+        Public Shared Function GetClass(type As Type) As RXClass
+            Return New RXClass(type)
+        End Function
+    End Class
 End Namespace
