@@ -89,4 +89,142 @@ Public Class GBoringConvTests
         Assert.Contains("Civil 3D" & vbCrLf & "Software\Autodesk\AutoCAD\R18.0\ACAD-8000" & vbCrLf & "R18.0" & vbCrLf & "ACAD-8000", run.Output)
         Assert.Contains("現在の座標系: JGD2K-02-7P", run.Output)
     End Sub
+
+    ''' <summary>A copy of the example's INDEX_D.XML in a folder of the run, with one text replaced.</summary>
+    Private Function IndexWith(folder As String, text As String, replacement As String) As String
+        Dim dir = Path.Combine(Work, folder)
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "INDEX_D.XML"), File.ReadAllText(HostRun.Data("delivery/INDEX_D.XML")).Replace(text, replacement))
+        Return HostPath(dir) & "\"
+    End Function
+
+    ''' <summary>Opens the wizard (ベースマップ設定) on a folder and acts in it.</summary>
+    Private Function Wizard(folder As String, ParamArray steps() As DialogStep) As DialogStep()
+        Return CreateAndAdd(folder, {New DialogStep("Dialog1", Sub(f) Click(f, "Btn_BMP"))}.Concat(steps).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub AutoSettingSetsTheNearestPlaneZoneAndMetres()
+        Dim message As String = Nothing, drawing = Path.Combine(Work, "new.xml")
+        File.WriteAllText(drawing, "<Drawing/>")
+        Dim run = HostRun.Run(drawing, Plugin, {"GBoringConv"},
+                              Wizard(Delivery, New DialogStep("WizardForm", Sub(f)
+                                                                                Click(f, "Btn_1")
+                                                                                message = HostRun.Find(Of Label)(f, "MsgLabel").Text
+                                                                                HostRun.Type("ADESETCRDSYS", "", "SAVE")
+                                                                            End Sub)))
+        Assert.EndsWith("JGD2K-09-7P" & vbCrLf & "Japan Geodetic Datum 2000 (7 Parameter Transform) Plane No.09", message)
+        Assert.Contains("現在の座標系: JGD2K-09-7P", run.Output)
+        Dim settings = XDocument.Load(run.Drawing).Root.Element("SettingsDrawing")
+        Assert.Equal({"aeccDrawingUnitsMeters", "aecc0_000", "aecc0_000", "aecc0_000"},
+                     {settings.@drawingUnits, settings.@coordinatePrecision, settings.@elevationPrecision, settings.@distancePrecision})
+    End Sub
+
+    <Fact>
+    Public Sub AutoSettingTakesTheZoneOfTheBoxOrNoneForAnErrorValue()
+        Dim messages As New List(Of String)
+        Dim read = New DialogStep("WizardForm", Sub(f)
+                                                    Click(f, "Btn_1")
+                                                    messages.Add(HostRun.Find(Of Label)(f, "MsgLabel").Text)
+                                                End Sub)
+        ' Sapporo: nearer the origin of zone XII (142°15', 44°) than XI's or XIII's.
+        Dim sapporo = IndexWith("sapporo", "<西側境界座標経度>1393700</西側境界座標経度>" & vbLf & "<東側境界座標経度>1394100</東側境界座標経度>" & vbLf & "<北側境界座標緯度>354000</北側境界座標緯度>" & vbLf & "<南側境界座標緯度>353800",
+                                "<西側境界座標経度>1412000</西側境界座標経度>" & vbLf & "<東側境界座標経度>1412200</東側境界座標経度>" & vbLf & "<北側境界座標緯度>430500</北側境界座標緯度>" & vbLf & "<南側境界座標緯度>430300")
+        HostRun.Run(Nothing, Plugin, {"GBoringConv"}, Wizard(sapporo, read))
+        Dim unknown = IndexWith("unknown", "<北側境界座標緯度>354000<", "<北側境界座標緯度>9999999<")
+        File.Delete(Sdf)
+        HostRun.Run(Nothing, Plugin, {"GBoringConv"}, Wizard(unknown, read))
+        Assert.EndsWith("JGD2K-12-7P" & vbCrLf & "Japan Geodetic Datum 2000 (7 Parameter Transform) Plane No.12", messages(0))
+        Assert.EndsWith("領域情報がありません。［手動設定］してください。", messages(1))
+    End Sub
+
+    <Fact>
+    Public Sub ManualSettingShowsTheProjectionSetByAdeSetCrdSys()
+        Dim message As Label = Nothing
+        Dim run = HostRun.Run(Nothing, Plugin, {"GBoringConv"},
+                              Wizard(Delivery, New DialogStep("WizardForm", Sub(f)
+                                                                                message = HostRun.Find(Of Label)(f, "MsgLabel")
+                                                                                HostRun.Type("JGD2K-05-7P")
+                                                                                Click(f, "Btn_2")
+                                                                            End Sub)))
+        Assert.Contains("コマンド: ADESETCRDSYS" & vbLf & "現在の座標系: " & vbLf & "座標系コード: JGD2K-05-7P", run.Output.Replace(vbCrLf, vbLf))
+        Assert.EndsWith("JGD2K-05-7P" & vbCrLf & "Japan Geodetic Datum 2000 (7 Parameter Transform) Plane No.05", message.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SettingWritesTheAreaKmlAndImportSendsImportGEData()
+        Dim message As Label = Nothing, opening As String = Nothing
+        Dim run = HostRun.Run(Nothing, Plugin, {"GBoringConv"},
+                              Wizard(Delivery, New DialogStep("WizardForm", Sub(f) Click(f, "Btn_4")),
+                                     New DialogStep("WizardForm", Sub(f) Click(f, "Btn_2")),
+                                     New DialogStep("MessageBoxForm", Sub(f)
+                                                                          opening = HostRun.MessageText(f)
+                                                                          f.Close()
+                                                                      End Sub),
+                                     New DialogStep("WizardForm", Sub(f)
+                                                                      message = HostRun.Find(Of Label)(f, "MsgLabel")
+                                                                      Click(f, "Btn_4")
+                                                                      Click(f, "Btn_3")
+                                                                  End Sub)))
+        Dim kml = Text.RegularExpressions.Regex.Match(run.Output, "KMLファイル (.*BORING_MAP\.kml) を作成しました。").Groups(1).Value
+        Assert.StartsWith(HostPath(Path.GetDirectoryName(Plugin)) & "\Support\", kml)
+        ' The ring: north-west, south-west, south-east, north-east, north-west (longitude first).
+        Dim ring = File.ReadAllLines(kml).SkipWhile(Function(l) Not l.Contains("<coordinates>")).Skip(1).Take(5).Select(Function(l) l.Trim())
+        Assert.Equal({"139.616666666667,35.6666666666667", "139.616666666667,35.6333333333333", "139.683333333333,35.6333333333333",
+                      "139.683333333333,35.6666666666667", "139.616666666667,35.6666666666667"}, ring)
+        ' The host cannot hand the file to a program, so the plug-in says so.
+        Assert.StartsWith("ファイル（" & kml & ")を開くことができません。", opening)
+        Assert.Contains("コマンド: ImportGEData", run.Output)
+        Assert.EndsWith("読み込みが終了しました。［終了］でダイアログを閉じてください。", message.Text)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateStopsWithoutAWorkspaceCoordinateSystem()
+        Dim message As String = Nothing
+        Dim run = HostRun.Run(Nothing, Plugin, {"GBoringConv"},
+                              CreateAndAdd(Delivery, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
+                                           New DialogStep("MessageBoxForm", Sub(f)
+                                                                                message = HostRun.MessageText(f)
+                                                                                f.Close()
+                                                                            End Sub)))
+        Assert.StartsWith("ワークスペースに座標系が設定されていません。", message)
+        Assert.DoesNotContain("を更新しました。", run.Output)
+        Assert.Empty(Features("ボーリング情報_FDO_1"))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateRefusesAnIncompleteMediaSet()
+        Dim message As String = Nothing
+        Dim disc = IndexWith("disc1", "<メディア総枚数>1<", "<メディア総枚数>2<")
+        HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
+                    CreateAndAdd(disc, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
+                                 New DialogStep("MessageBoxForm", Sub(f)
+                                                                      message = HostRun.MessageText(f)
+                                                                      f.Close()
+                                                                  End Sub)))
+        Assert.Equal("メディア枚数が不足しています。SDFファイルを更新できません。", message)
+        Assert.Empty(Features("電子納品情報_FDO_1"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateTakesASixthSdfButNotOneAlreadyListed()
+        Dim steps As New List(Of DialogStep), listed As String() = Nothing, message As String = Nothing
+        For i = 1 To 7
+            Dim name = HostPath(Path.Combine(Work, "FDO_" & If(i = 7, 1, i) & ".sdf"))
+            steps.Add(New DialogStep("Dialog1", Sub(f)
+                                                    listed = HostRun.Find(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
+                                                    Click(f, "Button_Create")
+                                                End Sub))
+            steps.Add(New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, name)))
+        Next
+        steps.Add(New DialogStep("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes))
+        steps.Add(New DialogStep("MessageBoxForm", Sub(f)
+                                                       message = HostRun.MessageText(f)
+                                                       f.Close()
+                                                   End Sub))
+        HostRun.Run(Nothing, Plugin, {"GBoringConv"}, steps.ToArray())
+        Assert.Equal({"FDO_1.sdf", "FDO_2.sdf", "FDO_3.sdf", "FDO_4.sdf", "FDO_5.sdf", "FDO_6.sdf"}, listed)
+        Assert.True(File.Exists(Path.Combine(Work, "FDO_6.sdf")))
+        Assert.Equal("接続中のファイルと同じファイルは作成できません。", message)
+    End Sub
 End Class
