@@ -14,10 +14,17 @@ Namespace Autodesk.AutoCAD.EditorInput
             Console.Write(If(parameter.Length = 0, message, String.Format(message, parameter)))
         End Sub
 
-        ''' <summary>The pick-first set; Error when nothing is selected, as the host gives it.</summary>
+        ''' <summary>
+        ''' The pick-first set; Error when nothing is selected, as the host gives it. Map features
+        ''' selected together come as one selected object, at the first one's place, whose
+        ''' sub-objects are all of them.
+        ''' </summary>
         Public Function SelectImplied() As PromptSelectionResult
             If PickFirst.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
-            Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(PickFirst.Select(Function(id) New SelectedObject(id))))
+            Dim db = HostApplicationServices.WorkingDatabase
+            Dim features = PickFirst.Where(Function(id) TypeOf db.Find(id.Number) Is Gis.Map.Platform.FeatureEntity).ToList()
+            Dim selected = PickFirst.Where(Function(id) Not features.Contains(id) OrElse id = features(0))
+            Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(selected.Select(Function(id) New SelectedObject(id, If(features.Contains(id), features, {id})))))
         End Function
     End Class
 
@@ -58,14 +65,15 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Class SelectedObject
         Public ReadOnly Property ObjectId As ObjectId
+        Private ReadOnly _subentities As IEnumerable(Of ObjectId)
 
-        Friend Sub New(id As ObjectId)
+        Friend Sub New(id As ObjectId, subentities As IEnumerable(Of ObjectId))
             ObjectId = id
+            _subentities = subentities
         End Sub
 
-        ''' <summary>The object itself as its one sub-object.</summary>
         Public Function GetSubentities() As SelectedSubObject()
-            Return {New SelectedSubObject(ObjectId)}
+            Return _subentities.Select(Function(id) New SelectedSubObject(id)).ToArray()
         End Function
     End Class
 
