@@ -18,6 +18,7 @@
 #include <proj.h>
 #include <stdint.h>
 #include <stdio.h>
+#include <stdlib.h>
 #include <string.h>
 
 #define ADE_ERR_CODE 1
@@ -59,8 +60,30 @@ static int set_code(uint16_t *kept, const uint16_t *code, int allow_empty)
     return 0;
 }
 
-int ade_projsetwscode(const uint16_t *code) { return set_code(ws_code, code, 1); }
-const uint16_t *ade_projgetwscode(void) { return ws_code; }
+/*
+ * The workspace code is the process's, as with the one engine of the host: it is kept in the
+ * environment (ADE_WSCODE), so that each copy of this library loaded in the process (beside
+ * acad.exe, beside a plug-in's UtilityCMath.dll) reads what any of them set.
+ */
+int ade_projsetwscode(const uint16_t *code)
+{
+    char a[CODE_MAX];
+    int i, rc = set_code(ws_code, code, 1);
+    if (rc) return rc;
+    for (i = 0; ws_code[i]; i++) a[i] = (char)ws_code[i];
+    a[i] = 0;
+    setenv("ADE_WSCODE", a, 1);
+    return 0;
+}
+
+const uint16_t *ade_projgetwscode(void)
+{
+    const char *a = getenv("ADE_WSCODE");
+    int i = 0;
+    while (a && i < CODE_MAX - 1 && a[i]) { ws_code[i] = (unsigned char)a[i]; i++; }
+    ws_code[i] = 0;
+    return ws_code;
+}
 int ade_projsetsrc(const uint16_t *code) { return set_code(src_code, code, 0); }
 int ade_projsetdest(const uint16_t *code) { return set_code(dest_code, code, 0); }
 
