@@ -450,6 +450,27 @@ NoCalc:
 NoMtext:
     End Sub
 
+    ''' <summary>
+    ''' Adds a horizontal (rotated, angle 0) dimension from originPt to centerdimpt, its dimension
+    ''' line through dimpt.
+    ''' </summary>
+    Private Function drwDimHor(ByVal originPt As Object, ByVal centerdimpt As Object, ByVal dimpt As Object) As Autodesk.AutoCAD.Interop.Common.AcadDimension
+        Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication _
+           = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
+        Dim doc As Autodesk.AutoCAD.Interop.AcadDocument = acadApp.ActiveDocument
+        drwDimHor = doc.ModelSpace.AddDimRotated(originPt, centerdimpt, dimpt, 0.0#)
+    End Function
+
+    ''' <summary>
+    ''' Adds an aligned dimension from originPt to centerdimpt, its dimension line through dimpt.
+    ''' </summary>
+    Private Function drwDimAln(ByVal originPt As Object, ByVal centerdimpt As Object, ByVal dimpt As Object) As Autodesk.AutoCAD.Interop.Common.AcadDimension
+        Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication _
+           = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
+        Dim doc As Autodesk.AutoCAD.Interop.AcadDocument = acadApp.ActiveDocument
+        drwDimAln = doc.ModelSpace.AddDimAligned(originPt, centerdimpt, dimpt)
+    End Function
+
     'メソッドテスト法面勾配を記入
     Private Sub DefSlopeGrade()
         Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication _

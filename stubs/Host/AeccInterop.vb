@@ -206,6 +206,15 @@ Namespace Autodesk.AECC.Interop.Land
         ReadOnly Property SpiralType As Integer
     End Interface
 
+    Public Interface AeccSampleLine
+        ReadOnly Property Station As Double
+    End Interface
+
+    Public Interface AeccSectionView
+        Inherits AutoCAD.Interop.Common.AcadEntity
+        ReadOnly Property Parent As AeccSampleLine
+    End Interface
+
     Public Interface AeccAlignmentSCSGroup
         Inherits AeccAlignmentEntity
         ReadOnly Property SpiralIn As AeccAlignmentSpiral

@@ -50,6 +50,11 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Shared Function ShowModalDialog(owner As IWin32Window, form As Form, persist As Boolean) As DialogResult
             Return form.ShowDialog(owner)
         End Function
+
+        ''' <summary>Shows the form modeless, owned by the window whose handle is given.</summary>
+        Public Shared Sub ShowModelessDialog(owner As IntPtr, form As Form)
+            form.Show(Control.FromHandle(owner))
+        End Sub
     End Class
 
     Public Class DocumentCollection

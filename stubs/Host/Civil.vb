@@ -567,4 +567,39 @@ Namespace Autodesk.Civil.Land.DatabaseServices
             End Get
         End Property
     End Class
+
+    ''' <summary>A sample line: the station where it cuts its alignment (its owner).</summary>
+    Public Class SampleLine
+        Inherits Entity
+        Implements AeccSampleLine
+
+        <XmlAttribute("name")>
+        Public Property Name As String
+        <XmlAttribute("station")>
+        Public Property Station As Double Implements AeccSampleLine.Station
+    End Class
+
+    ''' <summary>A section view: the section at its sample line, which owns it.</summary>
+    Public Class SectionView
+        Inherits Entity
+        Implements AeccSectionView
+
+        Public Overrides ReadOnly Property ObjectName As String
+            Get
+                Return "AeccDbGraphSectionView"
+            End Get
+        End Property
+
+        Friend Overrides ReadOnly Property DxfName As String
+            Get
+                Return "AECC_GRAPH_SECTION_VIEW"
+            End Get
+        End Property
+
+        Private ReadOnly Property Parent As AeccSampleLine Implements AeccSectionView.Parent
+            Get
+                Return DirectCast(Database.Find(OwnerNumber), SampleLine)
+            End Get
+        End Property
+    End Class
 End Namespace

@@ -1,5 +1,5 @@
 ' Stand-in for the host's Autodesk.AutoCAD.Geometry (not the host's own code). Points keep public
-' fields so that the drawing file can hold them.
+' fields so that the drawing file can hold them (a Point3d as attributes x, y and z).
 Namespace Autodesk.AutoCAD.Geometry
     Public Structure Point2d
         Public X As Double
@@ -12,8 +12,11 @@ Namespace Autodesk.AutoCAD.Geometry
     End Structure
 
     Public Structure Point3d
+        <Xml.Serialization.XmlAttribute("x")>
         Public X As Double
+        <Xml.Serialization.XmlAttribute("y")>
         Public Y As Double
+        <Xml.Serialization.XmlAttribute("z"), ComponentModel.DefaultValue(0.0)>
         Public Z As Double
 
         Public Sub New(x As Double, y As Double, z As Double)

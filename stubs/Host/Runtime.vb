@@ -101,4 +101,27 @@ Namespace Autodesk.AutoCAD.Runtime
             Return text
         End Function
     End Class
+
+    Public NotInheritable Class SystemObjects
+        Private Sub New()
+        End Sub
+
+        Public Shared ReadOnly Property DynamicLinker As DynamicLinker
+            Get
+                Return New DynamicLinker()
+            End Get
+        End Property
+    End Class
+
+    Public Class DynamicLinker
+        Friend Sub New()
+        End Sub
+
+        ''' <summary>The registry key of the product the host stands for (R18.0, ACAD-8000, Japanese).</summary>
+        Public ReadOnly Property ProductKey As String
+            Get
+                Return "Software\Autodesk\AutoCAD\R18.0\ACAD-8000:411"
+            End Get
+        End Property
+    End Class
 End Namespace
