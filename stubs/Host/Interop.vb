@@ -105,8 +105,8 @@ Namespace Autodesk.AutoCAD.Interop
 
         Public ReadOnly Property ModelSpace As AcadModelSpace
             Get
-                Dim blocks = DirectCast(Db.Find(Db.BlockTableId.Handle.Value), BlockTable)
-                Return New AcadModelSpace(DirectCast(Db.Find(blocks(BlockTableRecord.ModelSpace).Handle.Value), BlockTableRecord))
+                Dim blocks = DirectCast(Db.Find(Db.BlockTableId.Number), BlockTable)
+                Return New AcadModelSpace(DirectCast(Db.Find(blocks(BlockTableRecord.ModelSpace).Number), BlockTableRecord))
             End Get
         End Property
 
@@ -118,7 +118,7 @@ Namespace Autodesk.AutoCAD.Interop
 
         Public ReadOnly Property DimStyles As AcadDimStyles
             Get
-                Return New AcadDimStyles(DirectCast(Db.Find(Db.DimStyleTableId.Handle.Value), DimStyleTable))
+                Return New AcadDimStyles(DirectCast(Db.Find(Db.DimStyleTableId.Number), DimStyleTable))
             End Get
         End Property
 
