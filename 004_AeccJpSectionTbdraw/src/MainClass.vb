@@ -1,3 +1,32 @@
+Imports System.Runtime.InteropServices
+Imports Microsoft.Win32
+
+Imports Autodesk.Land
+Imports Autodesk.Land.Graphics
+Imports Autodesk.Civil.DatabaseServices
+Imports Autodesk.Civil
+Imports AeccLandApplicationServices = Autodesk.Civil.ApplicationServices
+Imports AeccManagedUiLand = Autodesk.Civil.ApplicationServices
+Imports Autodesk.Civil.Interop
+Imports AeccDbMgd = Autodesk.Civil.DatabaseServices
+Imports acdbmgd = Autodesk.AutoCAD.DatabaseServices
+Imports acbrmgd = Autodesk.AutoCAD.BoundaryRepresentation
+Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Application
+
+Imports Autodesk.AECC.Interop.Land
+Imports Autodesk.AECC.Interop.UiLand
+Imports AeccInterOpRuntime
+
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports System.Math
+Imports Autodesk.AutoCAD.Interop
+Imports Autodesk.AutoCAD.Interop.Common
+
+
 Partial Public Class MainClass
     Public Sub New()
 
@@ -434,5 +463,419 @@ Partial Public Class MainClass
         Return crossframestaname
 
     End Function
+
+
+    '-------------------------------------------------------------------------------
+    '　エントリーコマンド実処理（測点情報の作成）
+    '-------------------------------------------------------------------------------
+    Public Sub drawmlittb(ByVal origin As Object _
+             , ByRef acaddoc As AcadDocument, ByVal dimscale As Double, vallist As ArrayList)
+        '文字修飾設定
+        ' 作業用変数
+        Dim defaultScale As Double = 100
+        Dim w As Double
+        Dim h As Double
+        Dim hs As Double
+        Dim hsn As Double
+        Const TEXT_CATEGORY As Double = 3.5
+        Const TEXTMOJI_MAX = 2.5
+
+        ' 作画定数の縮尺比例調整
+        w = Me.processscale(10, defaultScale)
+        ' h is the column width and w is the row height, so x steps use h and y steps use w. The
+        ' grid is 4 columns of h by 5 rows of w.
+        h = Me.processscale(25, defaultScale)
+        hs = Me.processscale(TEXT_CATEGORY, defaultScale)
+        hsn = Me.processscale(TEXTMOJI_MAX, defaultScale)
+
+        ' 座標、寸法
+        Const Y_LENGTH = 5
+        Const X_LENGTH = 4
+
+        ' Moves the point to the table's top-left corner, so the caller's point ends up as the
+        ' lower-right corner. Because only the array reference is passed by value, the caller's
+        ' array is shifted too. With w = 10 and h = 25, (1000, 500) becomes (900, 550), and the
+        ' frame spans 100 across by 50 down.
+        origin(0) = origin(0) - X_LENGTH * h
+        origin(1) = origin(1) + Y_LENGTH * w
+        Dim pt0 As Double() = New Double() {origin(0), origin(1), origin(2)}
+        Dim pt1 As Double() = New Double() {origin(0), origin(1) - Y_LENGTH * w, origin(2)}
+        Dim pt2 As Double() = New Double() {origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2)}
+        Dim pt3 As Double() = New Double() {origin(0) + X_LENGTH * h, origin(1), origin(2)}
+
+        '外形
+
+        Dim mdls As AcadModelSpace = acaddoc.ModelSpace
+        ' AddPolyline takes a flat array with three coordinates per vertex, so 12 doubles give the
+        ' four corners in order.
+        Dim ptsptr(11) As Double
+        ptsptr(0) = pt0(0) : ptsptr(1) = pt0(1) : ptsptr(2) = pt0(2)
+        ptsptr(3) = pt1(0) : ptsptr(4) = pt1(1) : ptsptr(5) = pt1(2)
+        ptsptr(6) = pt2(0) : ptsptr(7) = pt2(1) : ptsptr(8) = pt2(2)
+        ptsptr(9) = pt3(0) : ptsptr(10) = pt3(1) : ptsptr(11) = pt3(2)
+        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        ' Closing the polyline draws the fourth edge from pt3 back to pt0.
+        pl.Closed = True
+
+        '横
+        Dim iY As Long
+        ' Only the 4 inner row dividers are drawn, because the frame already supplies the top and
+        ' bottom edges.
+        For iY = 1 To Y_LENGTH - 1
+            mdls.AddLine(Pnt(origin(0), origin(1) - iY * w, origin(2)), _
+                         Pnt(origin(0) + h * X_LENGTH, origin(1) - iY * w, origin(2)))
+        Next
+        '縦
+        mdls.AddLine(Pnt(origin(0) + h, origin(1), origin(2)), _
+                     Pnt(origin(0) + h, origin(1) - Y_LENGTH * w, origin(2)))
+        ' This line starts one row down, so the station row merges columns 1 and 2 into one value
+        ' cell. The station value is centred on x + 2h for that reason.
+        mdls.AddLine(Pnt(origin(0) + 2 * h, origin(1) - w, origin(2)), _
+                     Pnt(origin(0) + 2 * h, origin(1) - Y_LENGTH * w, origin(2)))
+        mdls.AddLine(Pnt(origin(0) + 3 * h, origin(1), origin(2)), _
+                     Pnt(origin(0) + 3 * h, origin(1) - Y_LENGTH * w, origin(2)))
+
+
+        '項目の書き出し
+        Dim txtp1 As AcadMText
+        ' Width 0 gives MText no wrapping width, so a label stays on one line whatever the column
+        ' width.
+        txtp1 = mdls.AddMText(Pnt(origin(0) + h / 2, origin(1) - w / 2, origin(2)), 0, "測　　　　 点")
+        txtp1.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp1.Height = hsn
+        ' The insertion point is set again after the attachment point changes. This keeps the
+        ' middle-centre anchor on the cell centre.
+        txtp1.InsertionPoint = (Pnt(origin(0) + h / 2, origin(1) - w / 2, origin(2)))
+
+        '地盤高
+        Dim txtp2 As AcadMText
+        txtp2 = mdls.AddMText(Pnt(origin(0) + h / 2, origin(1) - w - w / 2, origin(2)), 0, "地　 盤 　高")
+        txtp2.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp2.Height = hsn
+        txtp2.InsertionPoint = (Pnt(origin(0) + h / 2, origin(1) - w - w / 2, origin(2)))
+
+        '土工施工高
+        Dim txtp3 As AcadMText
+        ' Row 2 column 1 gets no value. The cut/fill height value goes to column 3 of this row.
+        txtp3 = mdls.AddMText(Pnt(origin(0) + h / 2, origin(1) - 2 * w - w / 2, origin(2)), 0, "土工施工高")
+        txtp3.Height = hsn
+        txtp3.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp3.InsertionPoint = (Pnt(origin(0) + h / 2, origin(1) - 2 * w - w / 2, origin(2)))
+
+        '計画高
+        Dim txtp4 As AcadMText
+        txtp4 = mdls.AddMText(Pnt(origin(0) + 2 * h + h / 2, origin(1) - w - w / 2, origin(2)), 0, "計　 画　 高")
+        txtp4.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp4.Height = hsn
+        txtp4.InsertionPoint = (Pnt(origin(0) + 2 * h + h / 2, origin(1) - w - w / 2, origin(2)))
+
+        '切盛高
+        Dim txtp5 As AcadMText
+        txtp5 = mdls.AddMText(Pnt(origin(0) + 2 * h + h / 2, origin(1) - 2 * w - w / 2, origin(2)), 0, "切　 盛　 高")
+        txtp5.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp5.Height = hsn
+        txtp5.InsertionPoint = (Pnt(origin(0) + 2 * h + h / 2, origin(1) - 2 * w - w / 2, origin(2)))
+
+        '切土面積
+        Dim txtp6 As AcadMText
+        txtp6 = mdls.AddMText(Pnt(origin(0) + h / 2, origin(1) - 3 * w - w / 2, origin(2)), 0, "切 土 面 積")
+        txtp6.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp6.Height = hsn
+        txtp6.InsertionPoint = (Pnt(origin(0) + h / 2, origin(1) - 3 * w - w / 2, origin(2)))
+
+
+        '盛土面積
+        Dim txtp7 As AcadMText
+        txtp7 = mdls.AddMText(Pnt(origin(0) + 2 * h + h / 2, origin(1) - 3 * w - w / 2, origin(2)), 0, "盛 土 面 積")
+        txtp7.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp7.Height = hsn
+        txtp7.InsertionPoint = (Pnt(origin(0) + 2 * h + h / 2, origin(1) - 3 * w - w / 2, origin(2)))
+
+
+        '切土量
+        Dim txtp8 As AcadMText
+        txtp8 = mdls.AddMText(Pnt(origin(0) + h / 2, origin(1) - 4 * w - w / 2, origin(2)), 0, "切　 土　 量")
+        txtp8.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp8.Height = hsn
+        txtp8.InsertionPoint = (Pnt(origin(0) + h / 2, origin(1) - 4 * w - w / 2, origin(2)))
+
+        '盛土量
+        Dim txtp9 As AcadMText
+        txtp9 = mdls.AddMText(Pnt(origin(0) + 2 * h + h / 2, origin(1) - 4 * w - w / 2, origin(2)), 0, "盛　 土　 量")
+        txtp9.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp9.Height = hsn
+        txtp9.InsertionPoint = (Pnt(origin(0) + 2 * h + h / 2, origin(1) - 4 * w - w / 2, origin(2)))
+
+        '値
+        Dim txtp10 As AcadMText
+        ' The station value is drawn even when it is empty. It uses the larger height hs, while
+        ' every other cell uses hsn.
+        txtp10 = mdls.AddMText(Pnt(origin(0) + 2 * h, origin(1) - w / 2, origin(2)), 0, vallist(0))
+        txtp10.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp10.Height = hs
+        txtp10.InsertionPoint = (Pnt(origin(0) + 2 * h, origin(1) - w / 2, origin(2)))
+
+        ' Entries 1 to 7 are skipped when empty. A Nothing entry also compares equal to "" in VB,
+        ' so it is skipped too. vallist needs at least 8 entries, or indexing throws.
+        If CStr(vallist(1)) <> "" Then
+            Dim txtp11 As AcadMText
+            txtp11 = mdls.AddMText(Pnt(origin(0) + h + h / 2, origin(1) - w - w / 2, origin(2)), 0, vallist(1))
+            txtp11.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp11.Height = hsn
+            txtp11.InsertionPoint = (Pnt(origin(0) + h + h / 2, origin(1) - w - w / 2, origin(2)))
+        End If
+
+        If CStr(vallist(2)) <> "" Then
+            Dim txtp12 As AcadMText
+            txtp12 = mdls.AddMText(Pnt(origin(0) + 3 * h + h / 2, origin(1) - w - w / 2, origin(2)), 0, vallist(2))
+            txtp12.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp12.Height = hsn
+            txtp12.InsertionPoint = (Pnt(origin(0) + 3 * h + h / 2, origin(1) - w - w / 2, origin(2)))
+        End If
+
+
+        If CStr(vallist(3)) <> "" Then
+            Dim txtp13 As AcadMText
+            txtp13 = mdls.AddMText(Pnt(origin(0) + 3 * h + h / 2, origin(1) - 2 * w - w / 2, origin(2)), 0, vallist(3))
+            txtp13.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp13.Height = hsn
+            txtp13.InsertionPoint = (Pnt(origin(0) + 3 * h + h / 2, origin(1) - 2 * w - w / 2, origin(2)))
+        End If
+
+        ' The list order differs from the grid: 4 is cut area, 5 is cut volume, 6 is fill area and
+        ' 7 is fill volume. Keep this mapping when the list is built.
+        If CStr(vallist(4)) <> "" Then
+            Dim txtp14 As AcadMText
+            txtp14 = mdls.AddMText(Pnt(origin(0) + h + h / 2, origin(1) - 3 * w - w / 2, origin(2)), 0, vallist(4))
+            txtp14.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp14.Height = hsn
+            txtp14.InsertionPoint = (Pnt(origin(0) + h + h / 2, origin(1) - 3 * w - w / 2, origin(2)))
+        End If
+
+        If CStr(vallist(5)) <> "" Then
+            Dim txtp15 As AcadMText
+            txtp15 = mdls.AddMText(Pnt(origin(0) + h + h / 2, origin(1) - 4 * w - w / 2, origin(2)), 0, vallist(5))
+            txtp15.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp15.Height = hsn
+            txtp15.InsertionPoint = (Pnt(origin(0) + h + h / 2, origin(1) - 4 * w - w / 2, origin(2)))
+        End If
+
+        If CStr(vallist(6)) <> "" Then
+            Dim txtp16 As AcadMText
+            txtp16 = mdls.AddMText(Pnt(origin(0) + 3 * h + h / 2, origin(1) - 3 * w - w / 2, origin(2)), 0, vallist(6))
+            txtp16.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp16.Height = hsn
+            txtp16.InsertionPoint = (Pnt(origin(0) + 3 * h + h / 2, origin(1) - 3 * w - w / 2, origin(2)))
+        End If
+
+        If CStr(vallist(7)) <> "" Then
+            Dim txtp17 As AcadMText
+            txtp17 = mdls.AddMText(Pnt(origin(0) + 3 * h + h / 2, origin(1) - 4 * w - w / 2, origin(2)), 0, vallist(7))
+            txtp17.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+            txtp17.Height = hsn
+            txtp17.InsertionPoint = (Pnt(origin(0) + 3 * h + h / 2, origin(1) - 4 * w - w / 2, origin(2)))
+        End If
+
+
+    End Sub
+
+
+    Sub drawtest(ByVal minobj As Object, ByVal maxobj As Object, ByRef acaddoc As AcadDocument)
+        ' Four corner vertices as x,y,z triples (12 doubles). The first two take the z of minobj
+        ' and the last two the z of maxobj.
+        Dim pts(11) As Double
+        Dim pl As AcadPolyline
+        pts(0) = CDbl(minobj(0))
+        pts(1) = CDbl(minobj(1))
+        pts(2) = CDbl(minobj(2))
+        pts(3) = CDbl(minobj(0))
+        pts(4) = CDbl(maxobj(1))
+        pts(5) = CDbl(minobj(2))
+        pts(6) = CDbl(maxobj(0))
+        pts(7) = CDbl(maxobj(1))
+        pts(8) = CDbl(maxobj(2))
+        pts(9) = CDbl(maxobj(0))
+        pts(10) = CDbl(minobj(1))
+        pts(11) = CDbl(maxobj(2))
+        pl = acaddoc.ModelSpace.AddPolyline(pts)
+        ' Closing adds the fourth edge back to the first vertex.
+        pl.Closed = True
+    End Sub
+
+    <CommandMethod("AECCJPSECTIONTBDRAW")>
+    Public Sub AECCJPSECTIONTBDRAW()
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim AcApplication As AcadApplication = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
+        Dim acaddoc As AcadDocument
+        Dim orgfirstpt As Double
+        Dim window As New MainWin
+        Dim type As Long = 0
+        acaddoc = AcApplication.ActiveDocument
+        Dim i As Long
+        Dim val As String = ""
+        Dim interval As Double = 100
+        Dim cinterval As Double = 20
+        Dim setcam As Boolean = False
+        Dim dispvalarray As New ArrayList
+        Dim gelev As AeccProfile = Nothing
+        Dim jelev As AeccProfile = Nothing
+        Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
+        Dim pp As String
+        Dim updirectory As Boolean
+        ' The current DIMSCALE is read once here and passed both to the station lookup and to
+        ' every table draw call.
+        orgfirstpt = db.Dimscale
+        ' Cancelling any dialog exits before anything is drawn or saved.
+        If Application.ShowModalDialog(window) <> Windows.Forms.DialogResult.OK Then
+            ed.WriteMessage("*ｷｬﾝｾﾙ*")
+            Exit Sub
+        End If
+        pp = "F3"
+        updirectory = False
+        ' setcam comes back False when no station data was found, and the command stops before the
+        ' option dialog.
+        Call getAlignmentSta(AcApplication, val, cinterval, interval, setcam, dispvalarray, gelev, jelev, getAlignmentName(window.filename), pp, orgfirstpt, updirectory)
+        If setcam = False Then
+            MsgBox("平面線形又は横断抽出ラインの情報が見つかりません", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "横断図数量表作成")
+            Exit Sub
+        End If
+        Dim comlist As New ArrayList
+        Dim comlist1 As New ArrayList
+        Call getcomlist(window.filename, comlist, comlist1)
+        Dim htlist As ArrayList
+        Dim setoptlist As ArrayList
+        If window.type = 0 Then
+            type = 0
+            Dim winsec As New JH1Opt
+            Dim valinit As New ArrayList
+            ' Setting slots 1/2/3 pair with type 0/1/2 and with the first argument of processxml.
+            ' The slot is saved only after OK.
+            Call readsetting(1, valinit)
+            winsec.valinitlist = valinit
+            winsec.comlist = comlist
+            winsec.comlist1 = comlist1
+            If Application.ShowModalDialog(winsec) <> Windows.Forms.DialogResult.OK Then
+                ed.WriteMessage("*ｷｬﾝｾﾙ*")
+                Exit Sub
+            End If
+            Call savsetting(1, winsec.vallist)
+            htlist = winsec.returnlist
+        ElseIf window.type = 1 Then
+            type = 1
+            Dim winsec As New JH2Opt
+            Dim valinit As New ArrayList
+            Call readsetting(2, valinit)
+            winsec.valinitlist = valinit
+            winsec.comlist = comlist
+            winsec.comlist1 = comlist1
+            If Application.ShowModalDialog(winsec) <> Windows.Forms.DialogResult.OK Then
+                ed.WriteMessage("*ｷｬﾝｾﾙ*")
+                Exit Sub
+            End If
+            Call savsetting(2, winsec.vallist)
+            htlist = winsec.returnlist
+        Else
+            type = 2
+            Dim winsec As New MlitOpt
+            Dim valinit As New ArrayList
+            Call readsetting(3, valinit)
+            winsec.valinitlist = valinit
+            winsec.comlist = comlist
+            winsec.comlist1 = comlist1
+            If Application.ShowModalDialog(winsec) <> Windows.Forms.DialogResult.OK Then
+                ed.WriteMessage("*ｷｬﾝｾﾙ*")
+                Exit Sub
+            End If
+            Call savsetting(3, winsec.vallist)
+            htlist = winsec.returnlist
+        End If
+        setoptlist = window.doptlist
+
+        ' dispvalarray holds groups of three: i is the station and i+2 is the value handed to the
+        ' draw routine. i+1 is not read here.
+        For i = 0 To dispvalarray.Count - 1 Step 3
+            Dim valpt As New ArrayList
+            Dim dispvalstring As String
+            Dim datum As Double = 0
+            Dim set1 As Boolean = False
+            Dim set2 As Boolean = False
+            Dim lev1 As Double = 0
+            Dim lev2 As Double = 0
+            dispvalstring = sokudenview(CDbl(dispvalarray(i)), val, interval, cinterval, pp, updirectory)
+            ' valpt always gets exactly four entries here: station text, jelev height, gelev
+            ' height, difference. Each missing value is an empty string, so the column positions
+            ' never shift.
+            valpt.Add(dispvalstring)
+            Dim jnull As Boolean = False
+            If Not jelev Is Nothing Then
+                ' Both ends are inclusive. ElevationAt is only called for stations inside the
+                ' profile's range.
+                If dispvalarray(i) >= jelev.StartingStation And dispvalarray(i) <= jelev.EndingStation Then
+                    Dim elev1 As Object
+                    elev1 = jelev.ElevationAt(CDbl(dispvalarray(i)))
+                    lev1 = CDbl(elev1)
+                    set1 = True
+                    datum = CDbl(elev1)
+                    Dim prec1 As Integer = 3
+                    prec1 = CInt(setoptlist(0))
+                    ' The format is built from an option digit, e.g. 2 gives "F2" and 12.3456
+                    ' shows as "12.35". Options 0, 1 and 3 set the precision here; option 2 is not
+                    ' read.
+                    dispvalstring = datum.ToString("F" + prec1.ToString)
+                    valpt.Add(dispvalstring)
+                Else
+                    jnull = True
+                End If
+            Else
+                jnull = True
+            End If
+            If jnull = True Then
+                valpt.Add("")
+            End If
+            Dim rnull As Boolean = False
+            If Not gelev Is Nothing Then
+                If dispvalarray(i) >= gelev.StartingStation And dispvalarray(i) <= gelev.EndingStation Then
+                    Dim elev2 As Object = gelev.ElevationAt(CDbl(dispvalarray(i)))
+                    lev2 = CDbl(elev2)
+                    set2 = True
+                    datum = CDbl(elev2)
+                    Dim prec2 As Integer = 3
+                    prec2 = CInt(setoptlist(1))
+                    dispvalstring = datum.ToString("F" + prec2.ToString)
+                    valpt.Add(dispvalstring)
+                Else
+                    rnull = True
+                End If
+            Else
+                rnull = True
+            End If
+            If rnull = True Then
+                valpt.Add("")
+            End If
+            ' The difference needs both heights. It is gelev minus jelev, e.g. 105.2 - 103.0 =
+            ' 2.2, shown as "2.200" with precision 3.
+            If set1 = True And set2 = True Then
+                datum = lev2 - lev1
+                Dim the1 As Integer = 3
+                the1 = CInt(setoptlist(3))
+                dispvalstring = datum.ToString("F" + the1.ToString)
+                valpt.Add(dispvalstring)
+            Else
+                valpt.Add("")
+            End If
+            If type = 0 Then
+                Call processxml(1, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
+                Call drawjhtb2(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+            ElseIf type = 1 Then
+                Call processxml(2, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
+                Call drawjhtb1(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+            Else
+                Call processxml(3, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
+                Call drawmlittb(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+            End If
+        Next
+
+        ed.WriteMessage("完了しました.")
+    End Sub
 
 End Class
