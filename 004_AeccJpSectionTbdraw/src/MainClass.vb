@@ -45,7 +45,7 @@ Partial Public Class MainClass
             xmlreader.MoveToElement()
             ' An empty crosssect has no end tag, so scanning inside it would run on into the next
             ' station's materials.
-            If (xmlreader.Name.ToLower() = "crosssect") And (Not xmlreader.IsEmptyElement) And (xmlreader.IsStartElement()) Then
+            If (xmlreader.Name.ToLower() = "crosssect") AndAlso (Not xmlreader.IsEmptyElement) AndAlso (xmlreader.IsStartElement()) Then
                 ' Stations match when both format to the same three decimals, so 120.0004 matches
                 ' 120.
                 If (CType(xmlreader.GetAttribute("sta"), Double).ToString("F3") = CType(sta, Double).ToString("F3")) Then
@@ -113,7 +113,7 @@ Partial Public Class MainClass
                                     End If
                                 End If
                             Next
-                        ElseIf (xmlreader.Name.ToLower() = "crosssect") And (Not xmlreader.IsStartElement()) Then
+                        ElseIf (xmlreader.Name.ToLower() = "crosssect") AndAlso (Not xmlreader.IsStartElement()) Then
                             ' Stops at this station's closing tag. The outer loop then resumes,
                             ' and a later crosssect that matches again can overwrite these slots.
                             Exit Do
@@ -679,6 +679,158 @@ Partial Public Class MainClass
 
     End Sub
 
+
+    '-------------------------------------------------------------------------------
+    '　ＪＨタイプ１の数量表（切土面積３、盛土面積３）
+    '-------------------------------------------------------------------------------
+    Public Sub drawjhtb2(ByVal origin As Object _
+             , ByRef acaddoc As AcadDocument, ByVal dimscale As Double, vallist As ArrayList)
+        Call drawjhtb(origin, acaddoc, 3, vallist)
+    End Sub
+
+    '-------------------------------------------------------------------------------
+    '　ＪＨタイプ２の数量表（切土面積４、盛土面積４）
+    '-------------------------------------------------------------------------------
+    Public Sub drawjhtb1(ByVal origin As Object _
+             , ByRef acaddoc As AcadDocument, ByVal dimscale As Double, vallist As ArrayList)
+        Call drawjhtb(origin, acaddoc, 4, vallist)
+    End Sub
+
+    ' drawmlittb's grid and first three rows, then one row per material: cut area n in columns
+    ' 0-1 and fill area n in columns 2-3. vallist holds the station, ground, plan and cut/fill
+    ' height, then count cut areas and count fill areas. The origin is the lower-right corner.
+    Private Sub drawjhtb(ByVal origin As Object, ByRef acaddoc As AcadDocument, ByVal count As Integer, ByVal vallist As ArrayList)
+        Dim defaultScale As Double = 100
+        Const TEXT_CATEGORY As Double = 3.5
+        Const TEXTMOJI_MAX = 2.5
+        Dim w As Double = Me.processscale(10, defaultScale)
+        Dim h As Double = Me.processscale(25, defaultScale)
+        Dim hs As Double = Me.processscale(TEXT_CATEGORY, defaultScale)
+        Dim hsn As Double = Me.processscale(TEXTMOJI_MAX, defaultScale)
+        Dim Y_LENGTH As Integer = 3 + count
+        Const X_LENGTH = 4
+
+        origin(0) = origin(0) - X_LENGTH * h
+        origin(1) = origin(1) + Y_LENGTH * w
+
+        '外形
+        Dim mdls As AcadModelSpace = acaddoc.ModelSpace
+        Dim ptsptr() As Double = {origin(0), origin(1), origin(2), _
+                                  origin(0), origin(1) - Y_LENGTH * w, origin(2), _
+                                  origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2), _
+                                  origin(0) + X_LENGTH * h, origin(1), origin(2)}
+        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        pl.Closed = True
+
+        '横
+        Dim iY As Long
+        For iY = 1 To Y_LENGTH - 1
+            mdls.AddLine(Pnt(origin(0), origin(1) - iY * w, origin(2)), _
+                         Pnt(origin(0) + h * X_LENGTH, origin(1) - iY * w, origin(2)))
+        Next
+        '縦
+        mdls.AddLine(Pnt(origin(0) + h, origin(1), origin(2)), _
+                     Pnt(origin(0) + h, origin(1) - Y_LENGTH * w, origin(2)))
+        mdls.AddLine(Pnt(origin(0) + 2 * h, origin(1) - w, origin(2)), _
+                     Pnt(origin(0) + 2 * h, origin(1) - Y_LENGTH * w, origin(2)))
+        mdls.AddLine(Pnt(origin(0) + 3 * h, origin(1), origin(2)), _
+                     Pnt(origin(0) + 3 * h, origin(1) - Y_LENGTH * w, origin(2)))
+
+        '項目の書き出し
+        Call drawtbtext(mdls, origin, h / 2, 0, w, "測　　　　 点", hsn)
+        Call drawtbtext(mdls, origin, h / 2, 1, w, "地　 盤 　高", hsn)
+        Call drawtbtext(mdls, origin, h / 2, 2, w, "土工施工高", hsn)
+        Call drawtbtext(mdls, origin, 2 * h + h / 2, 1, w, "計　 画　 高", hsn)
+        Call drawtbtext(mdls, origin, 2 * h + h / 2, 2, w, "切　 盛　 高", hsn)
+        Dim idx As Integer
+        For idx = 0 To count - 1
+            Call drawtbtext(mdls, origin, h / 2, 3 + idx, w, "切土面積" + CStr(idx + 1), hsn)
+            Call drawtbtext(mdls, origin, 2 * h + h / 2, 3 + idx, w, "盛土面積" + CStr(idx + 1), hsn)
+        Next
+
+        '値
+        Call drawtbtext(mdls, origin, 2 * h, 0, w, vallist(0), hs)
+        If CStr(vallist(1)) <> "" Then Call drawtbtext(mdls, origin, h + h / 2, 1, w, vallist(1), hsn)
+        If CStr(vallist(2)) <> "" Then Call drawtbtext(mdls, origin, 3 * h + h / 2, 1, w, vallist(2), hsn)
+        If CStr(vallist(3)) <> "" Then Call drawtbtext(mdls, origin, 3 * h + h / 2, 2, w, vallist(3), hsn)
+        For idx = 0 To count - 1
+            If CStr(vallist(4 + idx)) <> "" Then Call drawtbtext(mdls, origin, h + h / 2, 3 + idx, w, vallist(4 + idx), hsn)
+            If CStr(vallist(4 + count + idx)) <> "" Then Call drawtbtext(mdls, origin, 3 * h + h / 2, 3 + idx, w, vallist(4 + count + idx), hsn)
+        Next
+    End Sub
+
+    ' One text centred at x across from the table's left edge, in row iY.
+    Private Sub drawtbtext(ByVal mdls As AcadModelSpace, ByVal origin As Object, ByVal x As Double, ByVal iY As Integer, ByVal w As Double, ByVal text As String, ByVal height As Double)
+        Dim txtp As AcadMText
+        txtp = mdls.AddMText(Pnt(origin(0) + x, origin(1) - iY * w - w / 2, origin(2)), 0, text)
+        txtp.AttachmentPoint = Autodesk.AutoCAD.Interop.Common.AcAttachmentPoint.acAttachmentPointMiddleCenter
+        txtp.Height = height
+        txtp.InsertionPoint = (Pnt(origin(0) + x, origin(1) - iY * w - w / 2, origin(2)))
+    End Sub
+
+    '-------------------------------------------------------------------------------
+    '　線形の横断測点（横断抽出ラインと横断図）、縦断（地盤・計画）、測点間隔の取得
+    '-------------------------------------------------------------------------------
+    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef val As String, ByRef cinterval As Double, ByRef interval As Double, ByRef setcam As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef pp As String, ByVal dimscale As Double, ByRef updirectory As Boolean)
+        Dim aeccapp As AeccApplication = acadapp.GetInterfaceObject("AeccXUiLand.AeccApplication.7.0")
+        Dim aeccdoc As AeccDocument = aeccapp.ActiveDocument
+        Dim alignments As New ArrayList
+        Dim align As AeccAlignment = Nothing
+        Dim i, j, k As Integer
+        ' Site alignments first, then siteless ones; the first of the name is taken.
+        For i = 0 To aeccdoc.Sites.Count - 1
+            For j = 0 To aeccdoc.Sites.Item(i).Alignments.Count - 1
+                alignments.Add(aeccdoc.Sites.Item(i).Alignments.Item(j))
+            Next
+        Next
+        For j = 0 To aeccdoc.AlignmentsSiteless.Count - 1
+            alignments.Add(aeccdoc.AlignmentsSiteless.Item(j))
+        Next
+        For Each a As AeccAlignment In alignments
+            If a.Name = alignmentName Then
+                align = a
+                Exit For
+            End If
+        Next
+        If align Is Nothing Then Exit Sub
+
+        ' The station label increments; the caller's values stay where there is no label set.
+        If align.LabelSet.MajorStationLabelSet.Count > 0 Then
+            interval = align.LabelSet.MajorStationLabelSet.Item(0).Increment
+        End If
+        If align.LabelSet.MinorStationLabelSet.Count > 0 Then
+            cinterval = align.LabelSet.MinorStationLabelSet.Item(0).Increment
+        End If
+
+        ' 地盤高 comes from the existing-ground profile and 計画高 from the design profile.
+        For Each prof As AeccProfile In align.Profiles
+            If prof.Type = AeccProfileType.aeccExistingGround And jelev Is Nothing Then
+                jelev = prof
+            ElseIf prof.Type = AeccProfileType.aeccFinishedGround And gelev Is Nothing Then
+                gelev = prof
+            End If
+        Next
+
+        ' One group of three per sample line with a section view, in station order: the station,
+        ' the section view and the view's lower-right corner, where the table's corner goes.
+        For Each slg As AeccSampleLineGroup In align.SampleLineGroups
+            For Each sl As AeccSampleLine In slg.SampleLines
+                If sl.SectionViews.Count > 0 Then
+                    Dim sv As AeccSectionView = sl.SectionViews.Item(0)
+                    Dim minobj As Object = Nothing
+                    Dim maxobj As Object = Nothing
+                    sv.GetBoundingBox(minobj, maxobj)
+                    Dim corner() As Double = {CDbl(maxobj(0)), CDbl(minobj(1)), CDbl(minobj(2))}
+                    k = 0
+                    Do While k < dispvalarray.Count AndAlso CDbl(dispvalarray(k)) <= sl.Station
+                        k = k + 3
+                    Loop
+                    dispvalarray.InsertRange(k, New Object() {sl.Station, sv, corner})
+                End If
+            Next
+        Next
+        setcam = (dispvalarray.Count > 0)
+    End Sub
 
     Sub drawtest(ByVal minobj As Object, ByVal maxobj As Object, ByRef acaddoc As AcadDocument)
         ' Four corner vertices as x,y,z triples (12 doubles). The first two take the z of minobj

@@ -68,6 +68,8 @@ Namespace Autodesk.AECC.Interop.Land
         Property StartingStation As Double
         ReadOnly Property LabelSet As AeccAlignmentLabelSet
         ReadOnly Property Entities As AeccAlignmentEntities
+        ReadOnly Property Profiles As AeccProfiles
+        ReadOnly Property SampleLineGroups As AeccSampleLineGroups
         Sub PointLocation(station As Double, offset As Double, ByRef easting As Double, ByRef northing As Double)
     End Interface
 
@@ -212,7 +214,96 @@ Namespace Autodesk.AECC.Interop.Land
         ReadOnly Property Arc As AeccAlignmentArc
         ReadOnly Property SpiralOut As AeccAlignmentSpiral
     End Interface
+
+    Public Enum AeccProfileType
+        aeccExistingGround = 0
+        aeccFinishedGround = 1
+        aeccFile = 2
+    End Enum
+
+    Public Interface AeccProfile
+        Property Name As String
+        Property Type As AeccProfileType
+        ReadOnly Property StartingStation As Double
+        ReadOnly Property EndingStation As Double
+        Function ElevationAt(station As Double) As Double
+    End Interface
+
+    Public Interface AeccSampleLineGroup
+        Property Name As String
+        ReadOnly Property SampleLines As AeccSampleLines
+    End Interface
+
+    Public Interface AeccSampleLine
+        Property Name As String
+        Property Station As Double
+        ReadOnly Property SectionViews As AeccSectionViews
+    End Interface
+
+    Public Interface AeccSectionView
+        Property Name As String
+        Sub GetBoundingBox(ByRef minPoint As Object, ByRef maxPoint As Object)
+    End Interface
+
+    ''' <summary>A COM collection: Count, Item by index, For Each.</summary>
+    Public MustInherit Class AeccItems(Of T)
+        Private ReadOnly _items As List(Of T)
+
+        Friend Sub New(items As IEnumerable)
+            _items = items.Cast(Of T)().ToList()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _items.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Object) As T
+            Get
+                If CInt(index) < 0 OrElse CInt(index) >= _items.Count Then Throw New COMException("Index out of range")
+                Return _items(CInt(index))
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator
+            Return _items.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class AeccProfiles
+        Inherits AeccItems(Of AeccProfile)
+
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
+        End Sub
+    End Class
+
+    Public Class AeccSampleLineGroups
+        Inherits AeccItems(Of AeccSampleLineGroup)
+
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
+        End Sub
+    End Class
+
+    Public Class AeccSampleLines
+        Inherits AeccItems(Of AeccSampleLine)
+
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
+        End Sub
+    End Class
+
+    Public Class AeccSectionViews
+        Inherits AeccItems(Of AeccSectionView)
+
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
+        End Sub
+    End Class
 End Namespace
+
 
 Namespace Autodesk.AECC.Interop.UiLand
     <ProgId("AeccXUiLand.AeccApplication.7.0")>

@@ -104,3 +104,17 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         End Sub
     End Class
 End Namespace
+
+Namespace Autodesk.AutoCAD.ApplicationServices.Core
+    ''' <summary>The same application, as the later hosts name it.</summary>
+    Public NotInheritable Class Application
+        Private Sub New()
+        End Sub
+
+        Public Shared ReadOnly Property DocumentManager As DocumentCollection
+            Get
+                Return ApplicationServices.Application.DocumentManager
+            End Get
+        End Property
+    End Class
+End Namespace

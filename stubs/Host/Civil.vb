@@ -126,6 +126,18 @@ Namespace Autodesk.Civil.Land.DatabaseServices
             End Get
         End Property
 
+        Public ReadOnly Property Profiles As AeccProfiles Implements AeccAlignment.Profiles
+            Get
+                Return New AeccProfiles(Database.Objects.OfType(Of Profile)().Where(Function(p) p.OwnerNumber = Number))
+            End Get
+        End Property
+
+        Public ReadOnly Property SampleLineGroups As AeccSampleLineGroups Implements AeccAlignment.SampleLineGroups
+            Get
+                Return New AeccSampleLineGroups(Database.Objects.OfType(Of SampleLineGroup)().Where(Function(g) g.OwnerNumber = Number))
+            End Get
+        End Property
+
         Public ReadOnly Property LabelSet As AeccAlignmentLabelSet Implements AeccAlignment.LabelSet
             Get
                 Return New AeccAlignmentLabelSet(MajorStationIncrement, MinorStationIncrement)
@@ -566,5 +578,110 @@ Namespace Autodesk.Civil.Land.DatabaseServices
                 Return SpiralOut
             End Get
         End Property
+    End Class
+
+    ''' <summary>A profile of an alignment (its owner): elevations by station through its PVIs.</summary>
+    Public Class Profile
+        Inherits Entity
+        Implements AeccProfile
+
+        <XmlAttribute("name")>
+        Public Property Name As String Implements AeccProfile.Name
+        <XmlAttribute("type")>
+        Public Property Type As AeccProfileType Implements AeccProfile.Type
+        <XmlElement("PVI")>
+        Public PVIs As New List(Of ProfilePVI)
+
+        Public ReadOnly Property StartingStation As Double Implements AeccProfile.StartingStation
+            Get
+                Return PVIs.First().Station
+            End Get
+        End Property
+
+        Public ReadOnly Property EndingStation As Double Implements AeccProfile.EndingStation
+            Get
+                Return PVIs.Last().Station
+            End Get
+        End Property
+
+        ''' <summary>Straight between PVIs; a station off the profile raises a COMException.</summary>
+        Public Function ElevationAt(station As Double) As Double Implements AeccProfile.ElevationAt
+            For i = 1 To PVIs.Count - 1
+                Dim a = PVIs(i - 1), b = PVIs(i)
+                If station >= a.Station AndAlso station <= b.Station Then
+                    Return a.Elevation + (b.Elevation - a.Elevation) * (station - a.Station) / (b.Station - a.Station)
+                End If
+            Next
+            If PVIs.Count = 1 AndAlso station = StartingStation Then Return PVIs(0).Elevation
+            Throw New Runtime.InteropServices.COMException("The station is not on the profile.")
+        End Function
+    End Class
+
+    Public Class ProfilePVI
+        <XmlAttribute("station")>
+        Public Station As Double
+        <XmlAttribute("elevation")>
+        Public Elevation As Double
+    End Class
+
+    ''' <summary>A sample line group of an alignment (its owner); its sample lines are the ones it owns.</summary>
+    Public Class SampleLineGroup
+        Inherits DBObject
+        Implements AeccSampleLineGroup
+
+        <XmlAttribute("name")>
+        Public Property Name As String Implements AeccSampleLineGroup.Name
+
+        Public ReadOnly Property SampleLines As AeccSampleLines Implements AeccSampleLineGroup.SampleLines
+            Get
+                Return New AeccSampleLines(Database.Objects.OfType(Of SampleLine)().Where(Function(s) s.OwnerNumber = Number))
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A sample line at a station; its section views are the ones it owns.</summary>
+    Public Class SampleLine
+        Inherits Entity
+        Implements AeccSampleLine
+
+        <XmlAttribute("name")>
+        Public Property Name As String Implements AeccSampleLine.Name
+        <XmlAttribute("station")>
+        Public Property Station As Double Implements AeccSampleLine.Station
+
+        Public ReadOnly Property SectionViews As AeccSectionViews Implements AeccSampleLine.SectionViews
+            Get
+                Return New AeccSectionViews(Database.Objects.OfType(Of SectionView)().Where(Function(s) s.OwnerNumber = Number))
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A section view of a sample line (its owner): a graph whose lower-left corner is at x, y,
+    ''' one drawing unit an offset across and an elevation up.
+    ''' </summary>
+    Public Class SectionView
+        Inherits Entity
+        Implements AeccSectionView
+
+        <XmlAttribute("name")>
+        Public Property Name As String Implements AeccSectionView.Name
+        <XmlAttribute("x")>
+        Public X As Double
+        <XmlAttribute("y")>
+        Public Y As Double
+        <XmlAttribute("offsetMin")>
+        Public OffsetMin As Double
+        <XmlAttribute("offsetMax")>
+        Public OffsetMax As Double
+        <XmlAttribute("elevationMin")>
+        Public ElevationMin As Double
+        <XmlAttribute("elevationMax")>
+        Public ElevationMax As Double
+
+        Public Sub GetBoundingBox(ByRef minPoint As Object, ByRef maxPoint As Object) Implements AeccSectionView.GetBoundingBox
+            minPoint = New Double() {X, Y, 0}
+            maxPoint = New Double() {X + OffsetMax - OffsetMin, Y + ElevationMax - ElevationMin, 0}
+        End Sub
     End Class
 End Namespace

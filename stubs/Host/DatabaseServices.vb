@@ -92,7 +92,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Every object of the drawing, each written as an element named by its class.</summary>
         <XmlElement(GetType(BlockTable)), XmlElement(GetType(BlockTableRecord)),
          XmlElement(GetType(LayerTable)), XmlElement(GetType(LayerTableRecord)),
-         XmlElement(GetType(Site)), XmlElement(GetType(Alignment))>
+         XmlElement(GetType(Site)), XmlElement(GetType(Alignment)),
+         XmlElement(GetType(Profile)), XmlElement(GetType(SampleLineGroup)), XmlElement(GetType(SampleLine)),
+         XmlElement(GetType(SectionView)),
+         XmlElement(GetType(Line)), XmlElement(GetType(Polyline2d)), XmlElement(GetType(MText))>
         Public Objects As New List(Of DBObject)
 
         Private ReadOnly _byHandle As New Dictionary(Of Long, DBObject)
@@ -162,6 +165,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If Not Long.TryParse(handle, Globalization.NumberStyles.HexNumber, Nothing, number) Then Return Nothing
             Return Find(number)
         End Function
+
+        ''' <summary>The DIMSCALE system variable, kept with the drawing.</summary>
+        <XmlAttribute("dimscale")>
+        Public Property Dimscale As Double = 1.0
 
         <XmlIgnore>
         Public Property BlockTableId As ObjectId
@@ -388,5 +395,75 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class LayerTableRecord
         Inherits SymbolTableRecord
+    End Class
+
+    Public Class Line
+        Inherits Entity
+        Implements Interop.Common.AcadLine
+
+        Public Property StartPoint As Geometry.Point3d
+        Public Property EndPoint As Geometry.Point3d
+    End Class
+
+    ''' <summary>A polyline of 3D vertices (what the COM API's AddPolyline makes).</summary>
+    Public Class Polyline2d
+        Inherits Entity
+        Implements Interop.Common.AcadPolyline
+
+        <XmlElement("Vertex")>
+        Public Vertices As New List(Of Geometry.Point3d)
+        <XmlAttribute("closed")>
+        Public Property Closed As Boolean Implements Interop.Common.AcadPolyline.Closed
+    End Class
+
+    Public Enum AttachmentPoint
+        TopLeft = 1
+        MiddleCenter = 5
+    End Enum
+
+    ''' <summary>Multiline text; its COM members are views of the same values.</summary>
+    Public Class MText
+        Inherits Entity
+        Implements Interop.Common.AcadMText
+
+        <XmlAttribute("contents")>
+        Public Property Contents As String
+        Public Property Location As Geometry.Point3d
+        <XmlAttribute("height")>
+        Public Property TextHeight As Double
+        <XmlAttribute("width")>
+        Public Property Width As Double
+        <XmlAttribute("attachment")>
+        Public Property Attachment As AttachmentPoint = DatabaseServices.AttachmentPoint.TopLeft
+
+        <XmlIgnore>
+        Public Property InsertionPoint As Object Implements Interop.Common.AcadMText.InsertionPoint
+            Get
+                Return Interop.Common.AcadModelSpace.ToArray(Location)
+            End Get
+            Set(value As Object)
+                Location = Interop.Common.AcadModelSpace.ToPoint(value)
+            End Set
+        End Property
+
+        <XmlIgnore>
+        Public Property Height As Double Implements Interop.Common.AcadMText.Height
+            Get
+                Return TextHeight
+            End Get
+            Set(value As Double)
+                TextHeight = value
+            End Set
+        End Property
+
+        <XmlIgnore>
+        Public Property AttachmentPoint As Interop.Common.AcAttachmentPoint Implements Interop.Common.AcadMText.AttachmentPoint
+            Get
+                Return CType(Attachment, Interop.Common.AcAttachmentPoint)
+            End Get
+            Set(value As Interop.Common.AcAttachmentPoint)
+                Attachment = CType(value, DatabaseServices.AttachmentPoint)
+            End Set
+        End Property
     End Class
 End Namespace

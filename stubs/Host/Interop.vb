@@ -40,6 +40,12 @@ Namespace Autodesk.AutoCAD.Interop
                 Return New AcadUtility()
             End Get
         End Property
+
+        Public ReadOnly Property ModelSpace As Common.AcadModelSpace
+            Get
+                Return New Common.AcadModelSpace()
+            End Get
+        End Property
     End Class
 
     Public Class AcadUtility
@@ -59,4 +65,61 @@ Namespace Autodesk.AutoCAD.Interop.Common
         acGrads = 2
         acRadians = 3
     End Enum
+
+    Public Enum AcAttachmentPoint
+        acAttachmentPointTopLeft = 1
+        acAttachmentPointMiddleCenter = 5
+    End Enum
+
+    ''' <summary>The model space of the active drawing: what is added goes to its *Model_Space.</summary>
+    Public Class AcadModelSpace
+        Friend Sub New()
+        End Sub
+
+        Private Shared Function Append(Of T As DatabaseServices.Entity)(entity As T) As T
+            Dim db = DatabaseServices.HostApplicationServices.WorkingDatabase
+            Dim blocks = DirectCast(db.Find(db.BlockTableId.Number), DatabaseServices.BlockTable)
+            DirectCast(db.Find(blocks(DatabaseServices.BlockTableRecord.ModelSpace).Number), DatabaseServices.BlockTableRecord).AppendEntity(entity)
+            Return entity
+        End Function
+
+        ''' <summary>A COM point (an array of x, y, z) as a Point3d, and back.</summary>
+        Friend Shared Function ToPoint(point As Object) As Geometry.Point3d
+            Return New Geometry.Point3d(CDbl(point(0)), CDbl(point(1)), CDbl(point(2)))
+        End Function
+
+        Friend Shared Function ToArray(point As Geometry.Point3d) As Double()
+            Return {point.X, point.Y, point.Z}
+        End Function
+
+        Public Function AddLine(startPoint As Object, endPoint As Object) As AcadLine
+            Return Append(New DatabaseServices.Line With {.StartPoint = ToPoint(startPoint), .EndPoint = ToPoint(endPoint)})
+        End Function
+
+        ''' <summary>The vertices as one flat array, three coordinates a vertex.</summary>
+        Public Function AddPolyline(verticesList As Object) As AcadPolyline
+            Dim pl As New DatabaseServices.Polyline2d()
+            For i = 0 To UBound(verticesList) - 2 Step 3
+                pl.Vertices.Add(New Geometry.Point3d(verticesList(i), verticesList(i + 1), verticesList(i + 2)))
+            Next
+            Return Append(pl)
+        End Function
+
+        Public Function AddMText(insertionPoint As Object, width As Double, text As String) As AcadMText
+            Return Append(New DatabaseServices.MText With {.Location = ToPoint(insertionPoint), .Width = width, .Contents = text})
+        End Function
+    End Class
+
+    Public Interface AcadLine
+    End Interface
+
+    Public Interface AcadPolyline
+        Property Closed As Boolean
+    End Interface
+
+    Public Interface AcadMText
+        Property InsertionPoint As Object
+        Property Height As Double
+        Property AttachmentPoint As AcAttachmentPoint
+    End Interface
 End Namespace

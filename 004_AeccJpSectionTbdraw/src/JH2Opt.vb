@@ -1,0 +1,28 @@
+''' <summary>
+''' ＪＨタイプ２: which material of the report fills each of the four cut and four fill area rows. The
+''' caller sets valinitlist (the saved indices), comlist (fill names) and comlist1 (cut names)
+''' before showing it, and reads vallist (the chosen indices) and returnlist (the chosen names, ""
+''' for none) after OK.
+''' </summary>
+Public Class JH2Opt
+
+    Public valinitlist As New ArrayList
+    Public comlist As New ArrayList
+    Public comlist1 As New ArrayList
+    Public vallist As New ArrayList
+    Public returnlist As New ArrayList
+
+    Private Function combos() As System.Windows.Forms.ComboBox()
+        Return New System.Windows.Forms.ComboBox() {CutCombo1, CutCombo2, CutCombo3, CutCombo4, FillCombo1, FillCombo2, FillCombo3, FillCombo4}
+    End Function
+
+    Private Sub JH2Opt_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Call fillcombos(combos(), New ArrayList() {comlist1, comlist1, comlist1, comlist1, comlist, comlist, comlist, comlist}, valinitlist)
+    End Sub
+
+    Private Sub DoButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DoButton.Click
+        Call readcombos(combos(), vallist, returnlist)
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    End Sub
+
+End Class
