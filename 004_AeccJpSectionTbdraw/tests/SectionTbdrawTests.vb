@@ -65,4 +65,101 @@ Public Class SectionTbdrawTests
         ' Station 10's view stands apart at x 290; its row follows station 0 in the drawing.
         Assert.Contains("0+10.000", Table(run, 290, 0))
     End Sub
+
+    <Fact>
+    Public Sub JHType2DrawsFourCutAndFourFillRows()
+        Dim run = HostRun.Run(HostRun.Data("sections.xml"), Plugin, {"AECCJPSECTIONTBDRAW", "SAVE"},
+                              Main("RadioButton2"),
+                              Materials("JH2Opt", "土砂", "軟岩", "", "", "盛土", "路床", "", ""))
+        Dim texts = Table(run, 290, 0)
+        Assert.Equal({"切土面積4", "盛土面積4"}, texts.Skip(11).Take(2))
+        ' Ground 11, plan 11.6 at station 10; 軟岩 has no area there.
+        Assert.Equal({"0+10.000", "11.000", "11.600", "0.600", "2.500", "9.875", "4.250"}, texts.Skip(13))
+    End Sub
+
+    <Fact>
+    Public Sub MlitTableShowsAreasAndVolumes()
+        Dim run = HostRun.Run(HostRun.Data("sections.xml"), Plugin, {"AECCJPSECTIONTBDRAW", "SAVE"},
+                              Main("RadioButton3", 1, 1, 2, 2, 2, 0, 0),
+                              Materials("MlitOpt", "土砂", "土砂", "盛土", "盛土"))
+        ' Station 40 has no fill, so its fill cells stay empty.
+        Assert.Equal({"0+40.000", "14.0", "11.9", "-2.10", "15.75", "239"}, Table(run, 230, -80).Skip(9))
+    End Sub
+
+    <Fact>
+    Public Sub ProcessXmlFormatsEachTypesColumns()
+        Dim m As New AeccJpSectionTbdraw.MainClass()
+        Dim report = HostRun.Data("report.xml")
+        Dim decimals As New ArrayList From {3, 3, 3, 3, 1, 2, 0, 4}
+        ' Type 1: three area columns with decimals 4, then three with decimals 5; a row is appended.
+        Dim vals As New ArrayList From {"row"}
+        m.processxml(1, 20.0004, report, New ArrayList From {"土砂", "軟岩", "", "盛土", "路床", "盛土"}, vals, decimals)
+        Assert.Equal({"row", "8.1", "1.5", "", "3.50", "", "3.50"}, vals.Cast(Of String)())
+        ' Type 2: four and four.
+        vals = New ArrayList
+        m.processxml(2, 20, report, New ArrayList From {"", "", "", "軟岩", "盛土", "", "", ""}, vals, decimals)
+        Assert.Equal({"", "", "", "1.5", "3.50", "", "", ""}, vals.Cast(Of String)())
+        ' Type 3: cut area, cut volume, fill area, fill volume; a zero stays empty.
+        vals = New ArrayList
+        m.processxml(3, 20, report, New ArrayList From {"土砂", "土砂", "盛土", "盛土"}, vals, decimals)
+        m.processxml(3, 0, report, New ArrayList From {"土砂", "土砂", "盛土", "盛土"}, vals, decimals)
+        Assert.Equal({"8.1", "53", "3.50", "66.8750", "", "", "18.46", ""}, vals.Cast(Of String)())
+    End Sub
+
+    <Fact>
+    Public Sub StationLabelsCountMajorStations()
+        Dim m As New AeccJpSectionTbdraw.MainClass()
+        ' A major interval of 20 counts whole 20 m stations.
+        Assert.Equal("No.2+5.000", m.sokudenview(45, "No.", 20, 20, "F3", False))
+        Assert.Equal("No.2-5.000", m.sokudenview(-45, "No.", 20, 20, "F3", False))
+        Assert.Equal("No.0+0.000", m.sokudenview(0, "No.", 20, 20, "F3", False))
+        ' Any other counts majors up to the station, a station on a major included.
+        Assert.Equal("1+250.00", m.sokudenview(1250, "", 1000, 100, "F2", False))
+        Assert.Equal("1-250.00", m.sokudenview(-1250, "", 1000, 100, "F2", False))
+        Assert.Equal("1+0.000", m.sokudenview(100, "", 100, 20, "F3", False))
+        Assert.Equal("0+0.000", m.sokudenview(0, "", 100, 20, "F3", False))
+        Assert.Equal("20.5", m.sokudenview(20.5, "No.", 20, 20, "F1", True))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsKeepTheOtherTypesLines()
+        Dim m As New AeccJpSectionTbdraw.MainClass()
+        File.Delete(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "aecctbinfo.inf"))
+        Dim read = Function(stype As Integer)
+                       Dim vals As New ArrayList
+                       m.readsetting(stype, vals)
+                       Return vals.Cast(Of String)().ToArray()
+                   End Function
+        ' With no file the other types start at 0.
+        m.savsetting(2, New ArrayList From {"1", "2", "3", "4", "5", "6", "7", "8"})
+        Assert.Equal({"0", "0", "0", "0", "0", "0"}, read(1))
+        m.savsetting(3, New ArrayList From {"1", "0", "2", "0"})
+        m.savsetting(1, New ArrayList From {"2", "1", "0", "1", "1", "0"})
+        Assert.Equal({"2", "1", "0", "1", "1", "0"}, read(1))
+        Assert.Equal({"1", "2", "3", "4", "5", "6", "7", "8"}, read(2))
+        Assert.Equal({"1", "0", "2", "0"}, read(3))
+    End Sub
+
+    <Theory>
+    <InlineData("MainWin")>
+    <InlineData("JH1Opt")>
+    Public Sub CancelDrawsNothing(dialog As String)
+        Dim cancel As New DialogStep(dialog, Sub(f) HostRun.Find(Of Button)(f, "CanButton").PerformClick())
+        Dim run = HostRun.Run(HostRun.Data("sections.xml"), Plugin, {"AECCJPSECTIONTBDRAW", "SAVE"},
+                              If(dialog = "MainWin", {cancel}, {Main("RadioButton1"), cancel}))
+        Assert.Contains("*ｷｬﾝｾﾙ*", run.Output)
+        Assert.Equal(0, Count(run, "MText") + Count(run, "Polyline2d") + Count(run, "Line"))
+    End Sub
+
+    <Fact>
+    Public Sub NoAlignmentShowsTheMessage()
+        Dim title As String = Nothing
+        Dim run = HostRun.Run(Nothing, Plugin, {"AECCJPSECTIONTBDRAW"}, Main("RadioButton1"),
+                              New DialogStep("MessageBoxForm", Sub(f)
+                                                                   title = f.Text
+                                                                   f.Close()
+                                                               End Sub))
+        Assert.Equal("横断図数量表作成", title)
+        Assert.DoesNotContain("完了しました.", run.Output)
+    End Sub
 End Class
