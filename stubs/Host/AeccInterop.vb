@@ -304,7 +304,6 @@ Namespace Autodesk.AECC.Interop.Land
     End Class
 End Namespace
 
-
 Namespace Autodesk.AECC.Interop.UiLand
     <ProgId("AeccXUiLand.AeccApplication.7.0")>
     Public Class AeccApplication
