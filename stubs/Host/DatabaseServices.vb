@@ -99,7 +99,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
          XmlElement(GetType(DimStyleTable)), XmlElement(GetType(DimStyleTableRecord)), XmlElement(GetType(TableStyle)),
          XmlElement(GetType(Line)), XmlElement(GetType(DBText)), XmlElement(GetType(MText)), XmlElement(GetType(Leader)),
          XmlElement(GetType(RotatedDimension)), XmlElement(GetType(AlignedDimension)), XmlElement(GetType(Table)),
-         XmlElement(GetType(Site)), XmlElement(GetType(Alignment)), XmlElement(GetType(SampleLine)), XmlElement(GetType(SectionView)),
+         XmlElement(GetType(Polyline2d)),
+         XmlElement(GetType(Site)), XmlElement(GetType(Alignment)),
+         XmlElement(GetType(Profile)), XmlElement(GetType(SampleLineGroup)), XmlElement(GetType(SampleLine)),
+         XmlElement(GetType(SectionView)),
          XmlElement(GetType(Corridor)), XmlElement(GetType(Subassembly))>
         Public Objects As New List(Of DBObject)
 
@@ -202,6 +205,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If Not Long.TryParse(handle, Globalization.NumberStyles.HexNumber, Nothing, number) Then Return Nothing
             Return Find(number)
         End Function
+
+        ''' <summary>The DIMSCALE system variable.</summary>
+        <XmlIgnore>
+        Public Property Dimscale As Double
+            Get
+                Return CDbl(GetVariable("DIMSCALE"))
+            End Get
+            Set(value As Double)
+                SetVariable("DIMSCALE", value)
+            End Set
+        End Property
 
         <XmlIgnore>
         Public Property BlockTableId As ObjectId
@@ -682,27 +696,71 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>A multi-line text at its location, placed by its attachment point.</summary>
+    ''' <summary>A polyline of 3D vertices (what the COM API's AddPolyline makes).</summary>
+    Public Class Polyline2d
+        Inherits Entity
+        Implements AcadPolyline
+
+        <XmlElement("Vertex")>
+        Public Vertices As New List(Of Point3d)
+        <XmlAttribute("closed")>
+        Public Property Closed As Boolean Implements AcadPolyline.Closed
+    End Class
+
+    Public Enum AttachmentPoint
+        TopLeft = 1
+        TopCenter = 2
+        TopRight = 3
+        MiddleLeft = 4
+        MiddleCenter = 5
+        MiddleRight = 6
+        BottomLeft = 7
+        BottomCenter = 8
+        BottomRight = 9
+    End Enum
+
+    ''' <summary>Multiline text; its COM members are views of the same values.</summary>
     Public Class MText
         Inherits Entity
         Implements AcadMText
 
-        <XmlAttribute("text")>
+        <XmlAttribute("contents")>
         Public Property Contents As String
+        Public Property Location As Point3d
         <XmlAttribute("height")>
-        Public Property TextHeight As Double = 2.5
+        Public Property TextHeight As Double
         <XmlAttribute("width")>
         Public Property Width As Double
         <XmlAttribute("attachment")>
-        Public Property AttachmentPoint As AcAttachmentPoint = AcAttachmentPoint.acAttachmentPointTopLeft Implements AcadMText.AttachmentPoint
-        Public Property Location As Point3d
+        Public Property Attachment As AttachmentPoint = DatabaseServices.AttachmentPoint.TopLeft
 
-        Private Property ComHeight As Double Implements AcadMText.Height
+        <XmlIgnore>
+        Public Property InsertionPoint As Object Implements AcadMText.InsertionPoint
+            Get
+                Return ToComPoint(Location)
+            End Get
+            Set(value As Object)
+                Location = ToPoint3d(value)
+            End Set
+        End Property
+
+        <XmlIgnore>
+        Public Property Height As Double Implements AcadMText.Height
             Get
                 Return TextHeight
             End Get
             Set(value As Double)
                 TextHeight = value
+            End Set
+        End Property
+
+        <XmlIgnore>
+        Public Property AttachmentPoint As AcAttachmentPoint Implements AcadMText.AttachmentPoint
+            Get
+                Return CType(Attachment, AcAttachmentPoint)
+            End Get
+            Set(value As AcAttachmentPoint)
+                Attachment = CType(value, DatabaseServices.AttachmentPoint)
             End Set
         End Property
 
@@ -712,7 +770,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' </summary>
         Public Sub GetBoundingBox(ByRef MinPoint As Object, ByRef MaxPoint As Object) Implements AcadMText.GetBoundingBox
             Dim w = If(Width > 0, Width, Contents.Length * TextHeight)
-            Dim column = (AttachmentPoint - 1) Mod 3, row = (AttachmentPoint - 1) \ 3
+            Dim column = (Attachment - 1) Mod 3, row = (Attachment - 1) \ 3
             Dim x = Location.X - column * w / 2, y = Location.Y - TextHeight + row * TextHeight / 2
             MinPoint = New Double() {x, y, Location.Z}
             MaxPoint = New Double() {x + w, y + TextHeight, Location.Z}

@@ -356,9 +356,15 @@ Namespace Autodesk.AutoCAD.Interop.Common
 
     Public Interface AcadMText
         Inherits AcadEntity
+        Property InsertionPoint As Object
         Property Height As Double
         Property AttachmentPoint As AcAttachmentPoint
         Sub GetBoundingBox(ByRef MinPoint As Object, ByRef MaxPoint As Object)
+    End Interface
+
+    Public Interface AcadPolyline
+        Inherits AcadEntity
+        Property Closed As Boolean
     End Interface
 
     Public Interface AcadLeader
@@ -408,6 +414,15 @@ Namespace Autodesk.AutoCAD.Interop.Common
 
         Public Function AddLine(StartPoint As Object, EndPoint As Object) As AcadLine
             Return Append(New Line(ToPoint3d(StartPoint), ToPoint3d(EndPoint)))
+        End Function
+
+        ''' <summary>The vertices as one flat array, three coordinates a vertex.</summary>
+        Public Function AddPolyline(VerticesList As Object) As AcadPolyline
+            Dim pl As New Polyline2d()
+            For i = 0 To UBound(VerticesList) - 2 Step 3
+                pl.Vertices.Add(New Point3d(VerticesList(i), VerticesList(i + 1), VerticesList(i + 2)))
+            Next
+            Return Append(pl)
         End Function
 
         Public Function AddText(TextString As String, InsertionPoint As Object, Height As Double) As AcadText
