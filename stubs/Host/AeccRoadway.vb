@@ -1,7 +1,6 @@
 ' Stand-in for the host's Civil roadway COM API, Autodesk.AECC.Interop.Roadway and .UiRoadway (not
 ' the host's own code). Corridors and subassemblies of the drawing (Autodesk.Civil.Roadway.*)
-' implement the interfaces below; the collections are plain read-only lists.
-Imports System.Collections.ObjectModel
+' implement the interfaces below; the collections are the plain Land.AeccItems.
 Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Interop.Common
@@ -51,66 +50,66 @@ Namespace Autodesk.AECC.Interop.Roadway
     End Interface
 
     Public Class AeccCorridors
-        Inherits ReadOnlyCollection(Of AeccCorridor)
+        Inherits Land.AeccItems(Of AeccCorridor)
 
-        Friend Sub New(items As IEnumerable(Of AeccCorridor))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccBaselines
-        Inherits ReadOnlyCollection(Of AeccBaseline)
+        Inherits Land.AeccItems(Of AeccBaseline)
 
-        Friend Sub New(items As IEnumerable(Of AeccBaseline))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccAppliedSubassemblies
-        Inherits ReadOnlyCollection(Of AeccAppliedSubassembly)
+        Inherits Land.AeccItems(Of AeccAppliedSubassembly)
 
-        Friend Sub New(items As IEnumerable(Of AeccAppliedSubassembly))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccCalculatedPoints
-        Inherits ReadOnlyCollection(Of AeccCalculatedPoint)
+        Inherits Land.AeccItems(Of AeccCalculatedPoint)
 
-        Friend Sub New(items As IEnumerable(Of AeccCalculatedPoint))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccCorridorCodes
-        Inherits ReadOnlyCollection(Of String)
+        Inherits Land.AeccItems(Of String)
 
-        Friend Sub New(items As IEnumerable(Of String))
-            MyBase.New(If(items, {}).ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccRoadwayLinks
-        Inherits ReadOnlyCollection(Of AeccRoadwayLink)
+        Inherits Land.AeccItems(Of AeccRoadwayLink)
 
-        Friend Sub New(items As IEnumerable(Of AeccRoadwayLink))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccRoadwayPoints
-        Inherits ReadOnlyCollection(Of AeccRoadwayPoint)
+        Inherits Land.AeccItems(Of AeccRoadwayPoint)
 
-        Friend Sub New(items As IEnumerable(Of AeccRoadwayPoint))
-            MyBase.New(items.ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 
     Public Class AeccRoadwayCodes
-        Inherits ReadOnlyCollection(Of String)
+        Inherits Land.AeccItems(Of String)
 
-        Friend Sub New(items As IEnumerable(Of String))
-            MyBase.New(If(items, {}).ToList())
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
     End Class
 End Namespace

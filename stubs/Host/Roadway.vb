@@ -95,7 +95,7 @@ Namespace Autodesk.Civil.Roadway.DatabaseServices
 
         Private ReadOnly Property CorridorCodes As AeccCorridorCodes Implements AeccCalculatedPoint.CorridorCodes
             Get
-                Return New AeccCorridorCodes(Codes)
+                Return New AeccCorridorCodes(If(Codes, New String() {}))
             End Get
         End Property
 
@@ -149,7 +149,7 @@ Namespace Autodesk.Civil.Roadway.DatabaseServices
 
         Private ReadOnly Property RoadwayCodes As AeccRoadwayCodes Implements AeccRoadwayPoint.RoadwayCodes
             Get
-                Return New AeccRoadwayCodes(Codes)
+                Return New AeccRoadwayCodes(If(Codes, New String() {}))
             End Get
         End Property
     End Class
@@ -166,7 +166,7 @@ Namespace Autodesk.Civil.Roadway.DatabaseServices
 
         Private ReadOnly Property RoadwayCodes As AeccRoadwayCodes Implements AeccRoadwayLink.RoadwayCodes
             Get
-                Return New AeccRoadwayCodes(Codes)
+                Return New AeccRoadwayCodes(If(Codes, New String() {}))
             End Get
         End Property
 
