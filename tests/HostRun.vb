@@ -23,8 +23,8 @@ Public Class HostRun
 
     ''' <summary>
     ''' Starts acad.exe on a copy of the drawing (Nothing for a new one) with the plug-in, types the
-    ''' lines, acts out the steps in order as their forms show, then types QUIT. A run that stalls for
-    ''' 30 seconds closes its forms and quits, and the test fails.
+    ''' lines, acts out the steps in order as their forms show, then types QUIT. A run that stalls
+    ''' closes its forms and quits, and the test fails.
     ''' </summary>
     Public Shared Function Run(drawing As String, plugin As String, lines As String(), ParamArray steps() As DialogStep) As HostRun
         Dim result As New HostRun()
@@ -62,6 +62,16 @@ Public Class HostRun
                                    End If
                                End Sub
         If steps.Length = 0 Then input.Type("QUIT")
+        ' A prompt waiting for input blocks the timer: after 45 seconds empty lines cancel it.
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim watchdog As New Threading.Thread(Sub()
+                                                 If done.WaitOne(45000) Then Return
+                                                 stalled = True
+                                                 For Each line In {"", "", "", "QUIT"}
+                                                     input.Type(line)
+                                                 Next
+                                             End Sub) With {.IsBackground = True}
+        watchdog.Start()
         Dim oldIn = Console.In, oldOut = Console.Out
         Dim output As New StringWriter()
         Console.SetIn(input)
@@ -71,6 +81,7 @@ Public Class HostRun
             timer.Start()
             AcadHost.CommandLine.Main(If(drawing Is Nothing, {plugin}, {result.Drawing, plugin}))
         Finally
+            done.Set()
             timer.Dispose()
             Console.SetIn(oldIn)
             Console.SetOut(oldOut)
