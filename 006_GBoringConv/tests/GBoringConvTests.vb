@@ -86,7 +86,7 @@ Public Class GBoringConvTests
     <Fact>
     Public Sub GBTestSetsPlaneZoneIIAndWritesTheProduct()
         Dim run = HostRun.Run(Nothing, Plugin, {"GBTest", "ADESETCRDSYS", ""})
-        Assert.Contains("Civil 3D" & vbCrLf & "Software\Autodesk\AutoCAD\R18.0\ACAD-8000" & vbCrLf & "R18.0" & vbCrLf & "ACAD-8000", run.Output)
+        Assert.Contains("Civil 3D" & vbCrLf & "Software\Autodesk\AutoCAD\R18.0\ACAD-8000:411" & vbCrLf & "R18.0" & vbCrLf & "ACAD-8000:411", run.Output)
         Assert.Contains("現在の座標系: JGD2K-02-7P", run.Output)
     End Sub
 
