@@ -104,7 +104,6 @@ Namespace OSGeo.FDO.Commands.Feature
         Function ReadNext() As Boolean
         Function GetString(name As String) As String
         Function GetInt32(name As String) As Integer
-        Function GetDouble(name As String) As Double
         Sub Close()
     End Interface
 
@@ -449,10 +448,6 @@ Namespace OSGeo.FDO.Providers
 
         Public Function GetInt32(name As String) As Integer Implements IFeatureReader.GetInt32
             Return Integer.Parse(GetString(name), Globalization.CultureInfo.InvariantCulture)
-        End Function
-
-        Public Function GetDouble(name As String) As Double Implements IFeatureReader.GetDouble
-            Return Double.Parse(GetString(name), Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Sub Close() Implements IFeatureReader.Close

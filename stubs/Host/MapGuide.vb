@@ -155,10 +155,6 @@ Namespace OSGeo.MapGuide
             Return _reader.GetInt32(name)
         End Function
 
-        Public Function GetDouble(name As String) As Double
-            Return _reader.GetDouble(name)
-        End Function
-
         ''' <summary>The class's properties, identity first, in schema order.</summary>
         Public Function GetPropertyCount() As Integer
             Return PropertyNames().Count
