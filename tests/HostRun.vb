@@ -23,8 +23,8 @@ Public Class HostRun
 
     ''' <summary>
     ''' Starts acad.exe on a copy of the drawing (Nothing for a new one) with the plug-in, types the
-    ''' lines, acts out the steps in order as their forms show, then types QUIT. A run that stalls for
-    ''' 30 seconds closes its forms and quits, and the test fails.
+    ''' lines, acts out the steps in order as their forms show, then types QUIT. A run that stalls
+    ''' closes its forms and quits, and the test fails.
     ''' </summary>
     Public Shared Function Run(drawing As String, plugin As String, lines As String(), ParamArray steps() As DialogStep) As HostRun
         Dim result As New HostRun()
@@ -68,6 +68,16 @@ Public Class HostRun
                                    End If
                                End Sub
         If steps.Length = 0 Then input.Type("QUIT")
+        ' A prompt waiting for input blocks the timer: after 45 seconds empty lines cancel it.
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim watchdog As New Threading.Thread(Sub()
+                                                 If done.WaitOne(45000) Then Return
+                                                 stalled = True
+                                                 For Each line In {"", "", "", "QUIT"}
+                                                     input.Type(line)
+                                                 Next
+                                             End Sub) With {.IsBackground = True}
+        watchdog.Start()
         Dim oldIn = Console.In, oldOut = Console.Out
         Dim output As New StringWriter()
         Console.SetIn(input)
@@ -77,6 +87,7 @@ Public Class HostRun
             timer.Start()
             AcadHost.CommandLine.Main(If(drawing Is Nothing, {plugin}, {result.Drawing, plugin}))
         Finally
+            done.Set()
             timer.Dispose()
             Console.SetIn(oldIn)
             Console.SetOut(oldOut)
@@ -99,6 +110,27 @@ Public Class HostRun
     ''' <summary>The control of a form by its name.</summary>
     Public Shared Function Find(Of T As Control)(form As Form, name As String) As T
         Return DirectCast(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>In an open or save file dialog (Mono's DialogForm): types the path, then Open or Save.</summary>
+    Public Shared Sub ChooseFile(dialog As Form, path As String)
+        Dim controls = AllControls(dialog).ToList()
+        controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        controls.OfType(Of Button)().Single(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+    End Sub
+
+    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In AllControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm); its Text is the caption.</summary>
+    Public Shared Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
     End Function
 
     ''' <summary>A file of the test's data, copied beside the test assembly.</summary>
