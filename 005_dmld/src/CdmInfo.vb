@@ -1047,7 +1047,7 @@ Public Class CdmInfo
                     .Layer = inLayerName
                 End With
 
-            Catch e1 As System.Exception
+            Catch e1 As Exception
                 Try
                     ' Fallback symbols always go on the layer for "未定義", not on the element's own
                     ' layer.

@@ -542,9 +542,9 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Public Function InsertBlock(InsertionPoint As Object, Name As String, Xscale As Double, Yscale As Double,
                                     Zscale As Double, Rotation As Double, Optional Password As Object = Nothing) As AcadBlockReference
             Dim db = _block.Database
-            If Not DirectCast(db.Find(db.BlockTableId.Number), BlockTable).Has(Name) Then
-                Throw New COMException("Filer error", &H80020009)
-            End If
+            ' Looks the block up in the block table, which raises the host's eKeyNotFound for a
+            ' name the drawing lacks.
+            Dim blockId = DirectCast(db.Find(db.BlockTableId.Number), BlockTable)(Name)
             Return Append(New BlockReference With {.Name = Name, .Position = ToPoint3d(InsertionPoint),
                                                    .ScaleFactors = New Scale3d(Xscale, Yscale, Zscale), .Rotation = Rotation})
         End Function
