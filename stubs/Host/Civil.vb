@@ -46,7 +46,7 @@ Namespace Autodesk.Civil.Land.DatabaseServices
 
         Public ReadOnly Property Alignments As AeccAlignments Implements AeccSite.Alignments
             Get
-                Return New AeccAlignments(Database.Objects.OfType(Of Alignment)().Where(Function(a) a.OwnerNumber = Number))
+                Return New AeccAlignments(Owned(Of Alignment)())
             End Get
         End Property
     End Class
@@ -128,13 +128,13 @@ Namespace Autodesk.Civil.Land.DatabaseServices
 
         Public ReadOnly Property Profiles As AeccProfiles Implements AeccAlignment.Profiles
             Get
-                Return New AeccProfiles(Database.Objects.OfType(Of Profile)().Where(Function(p) p.OwnerNumber = Number))
+                Return New AeccProfiles(Owned(Of Profile)())
             End Get
         End Property
 
         Public ReadOnly Property SampleLineGroups As AeccSampleLineGroups Implements AeccAlignment.SampleLineGroups
             Get
-                Return New AeccSampleLineGroups(Database.Objects.OfType(Of SampleLineGroup)().Where(Function(g) g.OwnerNumber = Number))
+                Return New AeccSampleLineGroups(Owned(Of SampleLineGroup)())
             End Get
         End Property
 
@@ -634,7 +634,7 @@ Namespace Autodesk.Civil.Land.DatabaseServices
 
         Public ReadOnly Property SampleLines As AeccSampleLines Implements AeccSampleLineGroup.SampleLines
             Get
-                Return New AeccSampleLines(Database.Objects.OfType(Of SampleLine)().Where(Function(s) s.OwnerNumber = Number))
+                Return New AeccSampleLines(Owned(Of SampleLine)())
             End Get
         End Property
     End Class
@@ -651,7 +651,7 @@ Namespace Autodesk.Civil.Land.DatabaseServices
 
         Public ReadOnly Property SectionViews As AeccSectionViews Implements AeccSampleLine.SectionViews
             Get
-                Return New AeccSectionViews(Database.Objects.OfType(Of SectionView)().Where(Function(s) s.OwnerNumber = Number))
+                Return New AeccSectionViews(Owned(Of SectionView)())
             End Get
         End Property
     End Class

@@ -392,6 +392,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The objects of type T that this object owns, in drawing order.</summary>
+        Friend Function Owned(Of T As DBObject)() As IEnumerable(Of T)
+            Return Database.Objects.OfType(Of T)().Where(Function(o) o.OwnerNumber = Number)
+        End Function
+
         Public ReadOnly Property Handle As Handle
             Get
                 Return New Handle(Number)
@@ -570,7 +575,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend MustOverride Function NewRecord(name As String) As SymbolTableRecord
 
         Friend Function Records() As IEnumerable(Of SymbolTableRecord)
-            Return Database.Objects.OfType(Of SymbolTableRecord)().Where(Function(r) r.OwnerNumber = Number)
+            Return Owned(Of SymbolTableRecord)()
         End Function
 
         Private Function Record(key As String) As SymbolTableRecord
@@ -620,7 +625,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Friend Function Entities() As IEnumerable(Of Entity)
-            Return Database.Objects.OfType(Of Entity)().Where(Function(e) e.OwnerNumber = Number)
+            Return Owned(Of Entity)()
         End Function
 
         Public Function GetEnumerator() As IEnumerator
