@@ -18,47 +18,30 @@ Namespace Autodesk.AECC.Interop.Land
     End Interface
 
     Public Class AeccSites
-        Private ReadOnly _items As List(Of Site)
+        Inherits AeccItems(Of AeccSite)
 
-        Friend Sub New(items As IEnumerable(Of Site))
-            _items = items.ToList()
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Object) As AeccSite
-            Get
-                Return _items(CInt(index))
-            End Get
-        End Property
     End Class
 
     Public Class AeccAlignments
-        Private ReadOnly _items As List(Of Alignment)
+        Inherits AeccItems(Of AeccAlignment)
 
-        Friend Sub New(items As IEnumerable(Of Alignment))
-            _items = items.ToList()
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
         ''' <summary>By index, or by name (an unknown name raises a COMException).</summary>
-        Default Public ReadOnly Property Item(index As Object) As AeccAlignment
+        Default Public Shadows ReadOnly Property Item(index As Object) As AeccAlignment
             Get
                 If TypeOf index Is String Then
-                    Dim found = _items.FirstOrDefault(Function(a) a.Name = CStr(index))
-                    If found Is Nothing Then Throw New COMException("No alignment named " & CStr(index))
-                    Return found
+                    For Each a As AeccAlignment In Me
+                        If a.Name = CStr(index) Then Return a
+                    Next
+                    Throw New COMException("No alignment named " & CStr(index))
                 End If
-                Return _items(CInt(index))
+                Return MyBase.Item(index)
             End Get
         End Property
     End Class
@@ -96,49 +79,24 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The major station labels: one item when an increment is set, none otherwise.</summary>
     Public Class AeccLabelMajorStationSet
-        Private ReadOnly _increment As Double
+        Inherits AeccItems(Of AeccLabelMajorStationSetItem)
 
         Friend Sub New(increment As Double)
-            _increment = increment
+            MyBase.New(If(increment > 0, {New AeccLabelMajorStationSetItem With {.Increment = increment}}, {}))
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return If(_increment > 0, 1, 0)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Object) As AeccLabelMajorStationSetItem
-            Get
-                If CInt(index) >= Count Then Throw New COMException("Index out of range")
-                Return New AeccLabelMajorStationSetItem With {.Increment = _increment}
-            End Get
-        End Property
     End Class
 
     Public Class AeccLabelMajorStationSetItem
         Public Property Increment As Double
     End Class
 
+    ''' <summary>The minor station labels: one item when an increment is set, none otherwise.</summary>
     Public Class AeccLabelMinorStationSet
-        Private ReadOnly _increment As Double
+        Inherits AeccItems(Of AeccLabelMinorStationSetItem)
 
         Friend Sub New(increment As Double)
-            _increment = increment
+            MyBase.New(If(increment > 0, {New AeccLabelMinorStationSetItem With {.Increment = increment}}, {}))
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return If(_increment > 0, 1, 0)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Object) As AeccLabelMinorStationSetItem
-            Get
-                If CInt(index) >= Count Then Throw New COMException("Index out of range")
-                Return New AeccLabelMinorStationSetItem With {.Increment = _increment}
-            End Get
-        End Property
     End Class
 
     Public Class AeccLabelMinorStationSetItem
@@ -146,29 +104,18 @@ Namespace Autodesk.AECC.Interop.Land
     End Class
 
     Public Class AeccAlignmentEntities
-        Private ReadOnly _items As List(Of AlignmentEntity)
+        Inherits AeccItems(Of AeccAlignmentEntity)
 
-        Friend Sub New(items As List(Of AlignmentEntity))
-            _items = items
+        Friend Sub New(items As IEnumerable)
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Object) As AeccAlignmentEntity
-            Get
-                Return _items(CInt(index))
-            End Get
-        End Property
 
         ''' <summary>An unknown id raises a COMException.</summary>
         Public Function EntityAtId(id As Integer) As AeccAlignmentEntity
-            Dim found = _items.FirstOrDefault(Function(e) e.EntityId = id)
-            If found Is Nothing Then Throw New COMException("No entity " & id)
-            Return found
+            For Each e As AeccAlignmentEntity In Me
+                If e.Id = id Then Return e
+            Next
+            Throw New COMException("No entity " & id)
         End Function
     End Class
 
