@@ -119,7 +119,8 @@ Public Class HostRun
         controls.OfType(Of Button)().Single(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
     End Sub
 
-    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+    ''' <summary>Every control of a form, and theirs, depth first.</summary>
+    Friend Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
             Yield c
             For Each child In AllControls(c)

@@ -25,33 +25,20 @@ Public Class DmLoaderTests
 
     Private Function Message() As DialogStep
         Return New DialogStep("MessageBoxForm", Sub(f)
-                                                    Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
-                                                    Messages.Add(f.Text & "|" & CStr(text))
+                                                    Messages.Add(f.Text & "|" & HostRun.MessageText(f))
                                                     f.Close()
                                                 End Sub)
     End Function
 
-    Private Shared Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each grandChild In AllControls(child)
-                Yield grandChild
-            Next
-        Next
-    End Function
-
     ''' <summary>In the open-file dialog: types the path as the file name and clicks Open.</summary>
     Private Shared Function PickFile(path As String) As DialogStep
-        Return New DialogStep("DialogForm", Sub(f)
-                                                AllControls(f).OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-                                                DirectCast(f.AcceptButton, Button).PerformClick()
-                                            End Sub)
+        Return New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, path))
     End Function
 
     ''' <summary>In the folder dialog: opens My Computer, the disk holding the file system's root, then each folder of the path; OK.</summary>
     Private Shared Function PickFolder(folder As String) As DialogStep
         Return New DialogStep("DialogForm", Sub(f)
-                                                Dim tree = AllControls(f).OfType(Of TreeView)().Single()
+                                                Dim tree = HostRun.AllControls(f).OfType(Of TreeView)().Single()
                                                 Dim names = folder.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
                                                 Dim computer = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "My Computer")
                                                 computer.Expand()
