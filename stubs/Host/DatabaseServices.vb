@@ -13,7 +13,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Enum OpenMode
         ForRead = 0
         ForWrite = 1
-        ForNotify = 2
     End Enum
 
     Public Structure Handle
@@ -42,18 +41,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Sub New(number As Long)
             Me.Number = number
         End Sub
-
-        Public Shared ReadOnly Property Null As ObjectId
-            Get
-                Return New ObjectId(0)
-            End Get
-        End Property
-
-        Public ReadOnly Property IsNull As Boolean
-            Get
-                Return Number = 0
-            End Get
-        End Property
 
         Public ReadOnly Property Handle As Handle
             Get
@@ -302,7 +289,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>Objects are changed in place; Commit and Abort only end the transaction.</summary>
+    ''' <summary>Objects are changed in place; Commit only ends the transaction.</summary>
     Public Class Transaction
         Implements IDisposable
 
@@ -328,9 +315,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Public Sub Commit()
-        End Sub
-
-        Public Sub Abort()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -386,12 +370,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property OwnerId As ObjectId
-            Get
-                Return New ObjectId(OwnerNumber)
-            End Get
-        End Property
-
         ''' <summary>The objects of type T that this object owns, in drawing order.</summary>
         Friend Function Owned(Of T As DBObject)() As IEnumerable(Of T)
             Return Database.Objects.OfType(Of T)().Where(Function(o) o.OwnerNumber = Number)
@@ -402,9 +380,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return New Handle(Number)
             End Get
         End Property
-
-        Public Sub UpgradeOpen()
-        End Sub
 
         Public Sub [Erase]()
             Database?.Remove(Me)

@@ -47,7 +47,6 @@ Namespace Autodesk.AutoCAD.Runtime
         KeyNotFound = 5
         WasErased = 86
         DuplicateRecordName = 114
-        InvalidInput = 3
     End Enum
 
     ''' <summary>What the host raises from its .NET API.</summary>
