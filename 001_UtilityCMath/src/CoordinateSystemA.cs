@@ -123,6 +123,7 @@ namespace Utility.CMath
         }
 
         public DmsValue(string Degree, string Minute, string Second)
+            : this(int.Parse(Degree, System.Globalization.CultureInfo.InvariantCulture), int.Parse(Minute, System.Globalization.CultureInfo.InvariantCulture), double.Parse(Second, System.Globalization.CultureInfo.InvariantCulture))
         {
         }
 
@@ -211,12 +212,14 @@ namespace CoordinateSystem
         }
 
         public ProjectionException(string message, Exception ex)
+            : base(message, ex)
         {
             _sMessage = message;
             _innerException = ex;
         }
 
         public ProjectionException(string message, int errcode, Exception ex)
+            : base(message, ex)
         {
             _sMessage = message;
             _innerException = ex;
@@ -224,12 +227,14 @@ namespace CoordinateSystem
         }
 
         public ProjectionException(string message, int errcode)
+            : base(message)
         {
             _sMessage = message;
             _iErrCode = errcode;
         }
 
         public ProjectionException(string message)
+            : base(message)
         {
             _sMessage = message;
         }

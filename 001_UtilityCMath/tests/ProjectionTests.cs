@@ -18,6 +18,7 @@ public class ProjectionTests
         // 29.999999999 is meant as 30: the nudge keeps it from truncating to 29.
         Assert.Equal(30, new DmsValue(29.999999999).Degree);
         Assert.Equal(10.5, new DmsValue(10, 30, 0.0).Value, 9);
+        Assert.Equal(35.0 + 30.0 / 60.0 + 15.5 / 3600.0, new DmsValue("35", "30", "15.5").Value, 9);
     }
 
     [Fact]
@@ -46,6 +47,7 @@ public class ProjectionTests
         var proj = new Projection();
         var ex = Assert.Throws<ProjectionException>(() => proj.SrcCSCode = "LL-XYZ");
         Assert.Equal(1, ex.ErrorCode);
+        Assert.Equal("projection engine error 1: LL-XYZ", ex.Message);
         Assert.Null(proj.SrcCSCode);
     }
 }
