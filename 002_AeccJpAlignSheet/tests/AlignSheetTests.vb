@@ -62,9 +62,10 @@ Public Class AlignSheetTests
                                                  Assert.Equal({"本線", "側道"}, HostRun.Find(Of ComboBox)(f, "AlignComboBox").Items.Cast(Of String)())
                                                  Output(Nothing).Action(f)
                                              End Sub))
-        ' 本線 has no straight line at its end, so it gets no closing row; the offset alignment is left out.
+        ' 本線's two lines meet through its spiral-curve-spiral group at one IP: start, IP, end; the offset alignment is left out.
         Dim csv = Lines()
-        Assert.Equal("路線名,本線", csv(2))
+        Assert.Equal({"路線名,本線", "緩和曲線種類,,ピッチ,100,開始測点,0+0", "No.,X座標,Y座標,角度指示,IP方向角,IP間距離",
+                      "1,2000,1000,,0-0-0.00,156.6508", "2,2000,1156.6508,,38-11-49.87,136.6508", "3,2084.5007,1264.0429,,,"}, csv.Skip(2).Take(6))
         Assert.Equal(2, csv.Count(Function(l) l.StartsWith("路線名")))
         Assert.Equal("路線名,側道", csv(csv.ToList().IndexOf("路線名,本線") + 8))
     End Sub

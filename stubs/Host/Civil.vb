@@ -111,6 +111,18 @@ Namespace Autodesk.Civil.Land.DatabaseServices
                 dir = seg.DirectionAt(seg.Length)
                 sta += seg.Length
             Next
+            ' A line passes through the IPs where its extension meets the nearest lines before and
+            ' after it through curves; else through its own ends.
+            Dim prev As AlignmentLine = Nothing
+            For i = 0 To Segments.Count - 1
+                Dim line = TryCast(Segments(i), AlignmentLine)
+                If line Is Nothing Then Continue For
+                line.IP1 = line.StartPoint
+                line.IP2 = New Point2d(line.EndX, line.EndY)
+                Dim ip = If(prev Is Nothing OrElse Segments(i - 1) Is prev, Nothing, prev.Meet(line))
+                If ip.HasValue Then prev.IP2 = ip.Value : line.IP1 = ip.Value
+                prev = line
+            Next
             Return Segments
         End Function
 
@@ -303,15 +315,24 @@ Namespace Autodesk.Civil.Land.DatabaseServices
             Return Direction
         End Function
 
+        Friend IP1, IP2 As Point2d
+
+        ''' <summary>Where this line's extension meets the other's; none when they are parallel.</summary>
+        Friend Function Meet(other As AlignmentLine) As Point2d?
+            Dim a = Direction, b = other.Direction
+            If Math.Abs(Math.Sin(b - a)) < 0.000000001 Then Return Nothing
+            Return PointAt(((other.StartPoint.X - StartPoint.X) * Math.Sin(b) - (other.StartPoint.Y - StartPoint.Y) * Math.Cos(b)) / Math.Sin(b - a))
+        End Function
+
         Public ReadOnly Property PassThroughPoint1 As Point2d
             Get
-                Return StartPoint
+                Return IP1
             End Get
         End Property
 
         Public ReadOnly Property PassThroughPoint2 As Point2d
             Get
-                Return New Point2d(EndX, EndY)
+                Return IP2
             End Get
         End Property
 
