@@ -44,22 +44,20 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''  Reads the step picture embedded in the assembly as a bitmap.
         '''</summary>
         Friend ReadOnly Property active() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("active", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return New System.Drawing.Bitmap(GetType(Resources).Assembly.GetManifestResourceStream("GBoringConv.active.png"))
             End Get
         End Property
         
         '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''  Reads the step picture embedded in the assembly as a bitmap.
         '''</summary>
         Friend ReadOnly Property check() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("check", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return New System.Drawing.Bitmap(GetType(Resources).Assembly.GetManifestResourceStream("GBoringConv.check.png"))
             End Get
         End Property
     End Module
