@@ -124,7 +124,7 @@ Public Class ShowListForm
             End If
 
             '行ヘッダー幅を自動調整
-            ListGridView.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+            If ListGridView.Rows.Count > 0 Then ListGridView.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
 
             If nInXml = 0 Then
                 Exit While

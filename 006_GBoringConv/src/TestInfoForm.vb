@@ -244,7 +244,7 @@ Public Class TestInfoForm
             Next
         End If
 
-        GridView.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+        If GridView.Rows.Count > 0 Then GridView.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
         GridView.AutoResizeColumns()
         Return bret
     End Function

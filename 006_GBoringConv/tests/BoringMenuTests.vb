@@ -102,6 +102,20 @@ Public Class BoringMenuTests
     End Sub
 
     <Fact>
+    Public Sub TestInfoOpensWithEmptyTabsForABoringWithOnlyAWaterLevel()
+        Dim counts As Integer() = Nothing, water As String() = Nothing
+        Dim run = Me.Run(Nothing, Function(b1, b2) {"SELECT", b2, "CONTEXTMENU", "3"},
+                         New DialogStep("TestInfoForm", Sub(f)
+                                                            counts = Enumerable.Range(0, 5).Select(Function(i) HostRun.Find(Of DataGridView)(f, "GridView" & i).RowCount).ToArray()
+                                                            water = GBoringConvTests.Row(HostRun.Find(Of DataGridView)(f, "GridView4"), 0)
+                                                            f.Close()
+                                                        End Sub))
+        Assert.Equal({0, 0, 0, 0, 1}, counts)
+        Assert.Equal({"2009-10-06", "1.80"}, water)
+        Assert.Contains("コマンド: QUIT", run.Output)
+    End Sub
+
+    <Fact>
     Public Sub ReportsAndOtherResultsAreListed()
         Dim reports As New List(Of String()), others As New List(Of String())
         Run(Nothing, Function(b1, b2) {"SELECT", b2, "CONTEXTMENU", "5"},
