@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Security;
@@ -123,7 +124,7 @@ namespace Utility.CMath
         }
 
         public DmsValue(string Degree, string Minute, string Second)
-            : this(int.Parse(Degree, System.Globalization.CultureInfo.InvariantCulture), int.Parse(Minute, System.Globalization.CultureInfo.InvariantCulture), double.Parse(Second, System.Globalization.CultureInfo.InvariantCulture))
+            : this(int.Parse(Degree, CultureInfo.InvariantCulture), int.Parse(Minute, CultureInfo.InvariantCulture), double.Parse(Second, CultureInfo.InvariantCulture))
         {
         }
 
