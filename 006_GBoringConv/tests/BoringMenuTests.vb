@@ -25,14 +25,6 @@ Public Class BoringMenuTests
                            Conv.UpdateAndConnect({New DialogStep("Dialog1", Sub(f) HostRun.Type(lines(Boring(1), Boring(2))))}.Concat(steps).ToArray()))
     End Function
 
-    ''' <summary>Reads a message box's text and closes it.</summary>
-    Private Shared Function Message(into As List(Of String)) As DialogStep
-        Return New DialogStep("MessageBoxForm", Sub(f)
-                                                    into.Add(HostRun.MessageText(f))
-                                                    f.Close()
-                                                End Sub)
-    End Function
-
     ''' <summary>Reads every row of a form's grid and closes the form.</summary>
     Private Shared Function Grid(form As String, name As String, into As List(Of String())) As DialogStep
         Return New DialogStep(form, Sub(f)
@@ -51,7 +43,7 @@ Public Class BoringMenuTests
         Dim run = HostRun.Run(Nothing, GBoringConvTests.Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
                               Conv.UpdateAndConnect(New DialogStep("Dialog1", Sub(f) HostRun.Type("GBoringPublish")),
                                                     New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, GBoringConvTests.HostPath(kml))),
-                                                    Message(opening)))
+                                                    GBoringConvTests.Message(opening)))
         Assert.Contains("KMLファイル " & GBoringConvTests.HostPath(kml) & " を作成しました。", run.Output)
         Dim placemarks = XDocument.Load(kml).Descendants("{http://earth.google.com/kml/2.1}Placemark").ToList()
         Assert.Equal({"B-1", "B-2"}, placemarks.Select(Function(p) p.Elements().First().Value))
@@ -73,7 +65,7 @@ Public Class BoringMenuTests
                                                view.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(0, 0)})
                                                f.Close()
                                            End Sub),
-            Message(opening))
+            GBoringConvTests.Message(opening))
         Assert.Equal({"CP010001.JPG", "0.00", "5.00"}, rows(0))
         Assert.Equal({"CP010002.JPG", "5.00", "10.00"}, rows(1))
         Assert.Equal(2, rows.Count)
@@ -132,7 +124,7 @@ Public Class BoringMenuTests
     Public Sub FileItemsOpenTheBoringsFiles()
         Dim opening As New List(Of String)
         Run(Nothing, Function(b1, b2) {"SELECT", b1, "CONTEXTMENU", "1", "CONTEXTMENU", "2", "CONTEXTMENU", "5", "CONTEXTMENU", "7", "CONTEXTMENU", "9", "CONTEXTMENU", "10"},
-            Message(opening), Message(opening), Message(opening), Message(opening), Message(opening), Message(opening))
+            Enumerable.Repeat(GBoringConvTests.Message(opening), 6).ToArray())
         ' The host cannot hand a file to a program, so the plug-in names the file it tried.
         Dim tried = opening.Select(Function(m) m.Substring(0, m.IndexOf(")を開くことができません。")).Replace("ファイル（" & GBoringConvTests.Delivery, ""))
         Assert.Equal({"BORING\LOG\BRL0001.PDF", "BORING\DRA\BRD0001.P21", "BORING\DATA\BED0001.XML", "BORING\TEST\STLIST.PDF", "\INDEX_D.XML", "BORING\BORING.XML"}, tried)

@@ -26,6 +26,14 @@ Public Class GBoringConvTests
         HostRun.Find(Of Button)(form, button).PerformClick()
     End Sub
 
+    ''' <summary>Reads a message box's text and closes it.</summary>
+    Friend Shared Function Message(into As List(Of String)) As DialogStep
+        Return New DialogStep("MessageBoxForm", Sub(f)
+                                                    into.Add(HostRun.MessageText(f))
+                                                    f.Close()
+                                                End Sub)
+    End Function
+
     ''' <summary>In Dialog1: SDF作成 with the SDF path, then 電子納品データ追加 with the folder's INDEX_D.XML.</summary>
     Friend Function CreateAndAdd(folder As String, ParamArray more() As DialogStep) As DialogStep()
         Return New DialogStep() {
@@ -153,14 +161,11 @@ Public Class GBoringConvTests
 
     <Fact>
     Public Sub SettingWritesTheAreaKmlAndImportSendsImportGEData()
-        Dim message As Label = Nothing, opening As String = Nothing
+        Dim message As Label = Nothing, opening As New List(Of String)
         Dim run = HostRun.Run(Nothing, Plugin, {"GBoringConv"},
                               Wizard(Delivery, New DialogStep("WizardForm", Sub(f) Click(f, "Btn_4")),
                                      New DialogStep("WizardForm", Sub(f) Click(f, "Btn_2")),
-                                     New DialogStep("MessageBoxForm", Sub(f)
-                                                                          opening = HostRun.MessageText(f)
-                                                                          f.Close()
-                                                                      End Sub),
+                                     GBoringConvTests.Message(opening),
                                      New DialogStep("WizardForm", Sub(f)
                                                                       message = HostRun.Find(Of Label)(f, "MsgLabel")
                                                                       Click(f, "Btn_4")
@@ -173,42 +178,34 @@ Public Class GBoringConvTests
         Assert.Equal({"139.616666666667,35.6666666666667", "139.616666666667,35.6333333333333", "139.683333333333,35.6333333333333",
                       "139.683333333333,35.6666666666667", "139.616666666667,35.6666666666667"}, ring)
         ' The host cannot hand the file to a program, so the plug-in says so.
-        Assert.StartsWith("ファイル（" & kml & ")を開くことができません。", opening)
+        Assert.StartsWith("ファイル（" & kml & ")を開くことができません。", opening.Single())
         Assert.Contains("コマンド: ImportGEData", run.Output)
         Assert.EndsWith("読み込みが終了しました。［終了］でダイアログを閉じてください。", message.Text)
     End Sub
 
     <Fact>
     Public Sub UpdateStopsWithoutAWorkspaceCoordinateSystem()
-        Dim message As String = Nothing
+        Dim messages As New List(Of String)
         Dim run = HostRun.Run(Nothing, Plugin, {"GBoringConv"},
-                              CreateAndAdd(Delivery, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
-                                           New DialogStep("MessageBoxForm", Sub(f)
-                                                                                message = HostRun.MessageText(f)
-                                                                                f.Close()
-                                                                            End Sub)))
-        Assert.StartsWith("ワークスペースに座標系が設定されていません。", message)
+                              CreateAndAdd(Delivery, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")), Message(messages)))
+        Assert.StartsWith("ワークスペースに座標系が設定されていません。", messages.Single())
         Assert.DoesNotContain("を更新しました。", run.Output)
         Assert.Empty(Features("ボーリング情報_FDO_1"))
     End Sub
 
     <Fact>
     Public Sub UpdateRefusesAnIncompleteMediaSet()
-        Dim message As String = Nothing
+        Dim messages As New List(Of String)
         Dim disc = IndexWith("disc1", "<メディア総枚数>1<", "<メディア総枚数>2<")
         HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
-                    CreateAndAdd(disc, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
-                                 New DialogStep("MessageBoxForm", Sub(f)
-                                                                      message = HostRun.MessageText(f)
-                                                                      f.Close()
-                                                                  End Sub)))
-        Assert.Equal("メディア枚数が不足しています。SDFファイルを更新できません。", message)
+                    CreateAndAdd(disc, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")), Message(messages)))
+        Assert.Equal("メディア枚数が不足しています。SDFファイルを更新できません。", messages.Single())
         Assert.Empty(Features("電子納品情報_FDO_1"))
     End Sub
 
     <Fact>
     Public Sub CreateTakesASixthSdfButNotOneAlreadyListed()
-        Dim steps As New List(Of DialogStep), listed As String() = Nothing, message As String = Nothing
+        Dim steps As New List(Of DialogStep), listed As String() = Nothing, messages As New List(Of String)
         For i = 1 To 7
             Dim name = HostPath(Path.Combine(Work, "FDO_" & If(i = 7, 1, i) & ".sdf"))
             steps.Add(New DialogStep("Dialog1", Sub(f)
@@ -218,13 +215,10 @@ Public Class GBoringConvTests
             steps.Add(New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, name)))
         Next
         steps.Add(New DialogStep("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes))
-        steps.Add(New DialogStep("MessageBoxForm", Sub(f)
-                                                       message = HostRun.MessageText(f)
-                                                       f.Close()
-                                                   End Sub))
+        steps.Add(Message(messages))
         HostRun.Run(Nothing, Plugin, {"GBoringConv"}, steps.ToArray())
         Assert.Equal({"FDO_1.sdf", "FDO_2.sdf", "FDO_3.sdf", "FDO_4.sdf", "FDO_5.sdf", "FDO_6.sdf"}, listed)
         Assert.True(File.Exists(Path.Combine(Work, "FDO_6.sdf")))
-        Assert.Equal("接続中のファイルと同じファイルは作成できません。", message)
+        Assert.Equal("接続中のファイルと同じファイルは作成できません。", messages.Single())
     End Sub
 End Class
