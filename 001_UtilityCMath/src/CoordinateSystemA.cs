@@ -93,14 +93,14 @@ namespace Utility.CMath
             }
             set
             {
-                // The 1E-08 nudge stops a value like 29.999999999 from truncating to 29 when it is
-                // meant to be 30. The cast truncates toward zero, so negative inputs keep their
-                // sign on the degrees.
-                int num = (int)(value + 1E-08);
+                // The 1E-08 nudge, away from zero, stops a value like 29.999999999 (or -29.999999999)
+                // from truncating to 29 (-29) when it is meant to be 30 (-30). The cast truncates
+                // toward zero, so negative inputs keep their sign on the degrees.
+                int num = (int)(value + Math.Sign(value) * 1E-08);
                 _iDegree = num;
                 double num2 = value - (double)num;
                 // Same nudge for minutes; 10.5 gives fraction 0.5, 30 minutes and 0 seconds.
-                int num3 = (int)(num2 * 60.0 + 1E-08);
+                int num3 = (int)(num2 * 60.0 + Math.Sign(num2) * 1E-08);
                 _iMinute = num3;
                 // Seconds come from what is left after whole minutes, so they can be slightly
                 // negative when the nudge rounded the minutes up.
@@ -356,10 +356,9 @@ namespace CoordinateSystem.AutoCAD
                 }
                 return _asciiEncoder.GetString(array);
             }
-            // The four-byte buffer holds at most two chars, so the scan for a zero char that
-            // follows is bounded only by what mbtowc writes there.
-            char* ptr2 = (char*)NativeMethods.malloc(4u);
-            NativeMethods.mbtowc((char*)ptr2, (sbyte*)chr, 4u);
+            // Other path: the engine's chars are already two-byte (UTF-16) chars, so every byte of
+            // them up to the zero char goes to the UTF-16 decoder.
+            char* ptr2 = chr;
             char* ptr3 = ptr2;
             if (*(short*)ptr3 != 0)
             {
@@ -369,16 +368,15 @@ namespace CoordinateSystem.AutoCAD
                 }
                 while (*(short*)ptr3 != 0);
             }
-            int num3 = (int)((nint)ptr3 - (nint)ptr2) >> 1;
+            // The pointer difference is the count of bytes before the terminator.
+            int num3 = (int)((nint)ptr3 - (nint)ptr2);
             byte[] array2 = new byte[num3];
             int num4 = 0;
             if (0 < num3)
             {
                 do
                 {
-                    // Keeps only the low byte of each char before decoding as UTF-16, which reads
-                    // those bytes in pairs.
-                    array2[num4] = (byte)(*(ushort*)(2 * num4 + (nint)ptr2));
+                    array2[num4] = *(byte*)(num4 + (nint)ptr2);
                     num4++;
                 }
                 while (num4 < num3);

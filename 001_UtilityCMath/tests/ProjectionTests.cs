@@ -17,6 +17,11 @@ public class ProjectionTests
 
         // 29.999999999 is meant as 30: the nudge keeps it from truncating to 29.
         Assert.Equal(30, new DmsValue(29.999999999).Degree);
+        // And away from zero for negative angles: -30 stays -30d 0' 0".
+        var negative = new DmsValue(-30.0);
+        Assert.Equal(-30, negative.Degree);
+        Assert.Equal(0, negative.Minute);
+        Assert.Equal(0.0, negative.Second, 6);
         Assert.Equal(10.5, new DmsValue(10, 30, 0.0).Value, 9);
         Assert.Equal(35.0 + 30.0 / 60.0 + 15.5 / 3600.0, new DmsValue("35", "30", "15.5").Value, 9);
     }
