@@ -384,6 +384,7 @@ Partial Public Class MainClass
                 tstr = xmlreader.GetAttribute("name")
             End If
         Loop
+        xmlreader.Close()
     End Sub
     Function processscale(ByVal val As Double, ByVal dimscale As Double) As Double
         ' For example, val = 2.5 with dimscale = 500 gives 1.25.
