@@ -39,6 +39,7 @@ Public Class AlignSheet
         If sErrWriter <> "" Then
             Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage("出力ファイルへ書き出すエラー 内容：" & _
                                                           sErrWriter & vbCrLf)
+            Final(oStreamWriter)
             Exit Sub
         End If
 
