@@ -61,6 +61,7 @@ Public Class IPSheet
         sRet = WriteData(oFile, sAlignmentName, oAeccDoc)
         If sRet <> "" Then
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage("機能：[出力ファイルへ書き出すエラー] エラー内容：[" & sRet & "]" & vbNewLine)
+            Call Final(oFile)
             Exit Sub
         End If
 

@@ -71,6 +71,18 @@ Public Class AlignSheetTests
     End Sub
 
     <Fact>
+    Public Sub FailedWriteClosesTheFile()
+        ' Neither command can write an alignment with no entities: each says so and closes the file
+        ' with the lines written before.
+        For Each commandName In {"AECCJPALIGNSHEET", "AECCJPIPSHEET"}
+            Dim run = HostRun.Run(HostRun.Data("noentities.xml"), Plugin, {commandName}, Output(Nothing))
+            Assert.Contains("出力ファイルへ書き出すエラー", run.Output)
+            Assert.Equal("路線名,空", Lines()(2))
+            File.Delete(Csv)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub CancelWritesNoFile()
         Dim run = HostRun.Run(HostRun.Data("alignments.xml"), Plugin, {"AECCJPALIGNSHEET"},
                               New DialogStep("Window", Sub(f) HostRun.Find(Of Button)(f, "CanButton").PerformClick()))
