@@ -311,6 +311,10 @@ L0:
                                 & sRadiusIn & "," & oSpiralOut.A & "," & sRadiusOut & "," _
                                 & Math.Round(oSpiralOut.Length, 4) & "," & sTangentBearing & "," _
                                 & FormatSpiralType(oSpiralOut.SpiralType))
+            Else
+                ' Other entity groups have no rows here, so the block would be incomplete.
+                sErr = "未対応のエンティティです！ 種類：" & oAeccAlignmentEntity.Type
+                Return sErr
             End If
         End While
 
