@@ -351,8 +351,9 @@ L0:
                 ' An empty name selects every alignment. Otherwise only alignments whose name
                 ' matches exactly are written.
                 If sAlignmentName = "" Or (sAlignmentName <> "" And sAlignmentName = oAeccAlignment.Name) Then
-                    ' sErr keeps only the result of the last alignment written.
+                    ' Stops at the first alignment that fails; rows already written stay in the file.
                     sErr = WriteAlignmentData(oFile, sAlignmentName, oAeccDoc, oAeccAlignment)
+                    If sErr <> "" Then Return sErr
                 End If
             Next
         Next
@@ -367,6 +368,7 @@ L0:
 
             If sAlignmentName = "" Or (sAlignmentName <> "" And sAlignmentName = oAeccAlignment.Name) Then
                 sErr = WriteAlignmentData(oFile, sAlignmentName, oAeccDoc, oAeccAlignment)
+                If sErr <> "" Then Return sErr
             End If
         Next
 
