@@ -292,7 +292,7 @@ L0:
                         If WriteData <> "" Then
                             ' Stops at the first alignment that fails; rows already written stay
                             ' in the file.
-                            Throw New System.Exception("exception")
+                            Throw New System.Exception(WriteData)
                         End If
                     End If
 
