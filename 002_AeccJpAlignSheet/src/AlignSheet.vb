@@ -39,6 +39,7 @@ Public Class AlignSheet
         If sErrWriter <> "" Then
             Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage("出力ファイルへ書き出すエラー 内容：" & _
                                                           sErrWriter & vbCrLf)
+            Final(oStreamWriter)
             Exit Sub
         End If
 
@@ -310,6 +311,10 @@ L0:
                                 & sRadiusIn & "," & oSpiralOut.A & "," & sRadiusOut & "," _
                                 & Math.Round(oSpiralOut.Length, 4) & "," & sTangentBearing & "," _
                                 & FormatSpiralType(oSpiralOut.SpiralType))
+            Else
+                ' Other entity groups have no rows here, so the block would be incomplete.
+                sErr = "未対応のエンティティです！ 種類：" & oAeccAlignmentEntity.Type
+                Return sErr
             End If
         End While
 
@@ -346,8 +351,9 @@ L0:
                 ' An empty name selects every alignment. Otherwise only alignments whose name
                 ' matches exactly are written.
                 If sAlignmentName = "" Or (sAlignmentName <> "" And sAlignmentName = oAeccAlignment.Name) Then
-                    ' sErr keeps only the result of the last alignment written.
+                    ' Stops at the first alignment that fails; rows already written stay in the file.
                     sErr = WriteAlignmentData(oFile, sAlignmentName, oAeccDoc, oAeccAlignment)
+                    If sErr <> "" Then Return sErr
                 End If
             Next
         Next
@@ -362,6 +368,7 @@ L0:
 
             If sAlignmentName = "" Or (sAlignmentName <> "" And sAlignmentName = oAeccAlignment.Name) Then
                 sErr = WriteAlignmentData(oFile, sAlignmentName, oAeccDoc, oAeccAlignment)
+                If sErr <> "" Then Return sErr
             End If
         Next
 

@@ -61,6 +61,7 @@ Public Class IPSheet
         sRet = WriteData(oFile, sAlignmentName, oAeccDoc)
         If sRet <> "" Then
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage("機能：[出力ファイルへ書き出すエラー] エラー内容：[" & sRet & "]" & vbNewLine)
+            Call Final(oFile)
             Exit Sub
         End If
 
@@ -291,7 +292,7 @@ L0:
                         If WriteData <> "" Then
                             ' Stops at the first alignment that fails; rows already written stay
                             ' in the file.
-                            Throw New System.Exception("exception")
+                            Throw New System.Exception(WriteData)
                         End If
                     End If
 
