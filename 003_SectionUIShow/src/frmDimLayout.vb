@@ -615,8 +615,8 @@ NoMtext:
         With acadText2
             .Alignment = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentBottomCenter
             .TextAlignmentPoint = leaderpt
-            ' The rotation pivots on the midpoint, not on leaderpt.
-            .Rotate(ptA, LineAngle)
+            ' The rotation pivots on leaderpt, so the text keeps its offset along the line's normal.
+            .Rotate(leaderpt, LineAngle)
             .Update()
         End With
 

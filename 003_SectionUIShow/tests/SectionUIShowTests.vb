@@ -111,8 +111,8 @@ Public Class SectionUIShowTests
         Assert.Equal(Math.Atan2(2, 5), grade.Rotation, 6)
         Assert.Equal(AcAlignment.acAlignmentBottomCenter, grade.Alignment)
         Assert.Equal(0.2, grade.Height)
-        ' Half a text height off the midpoint (97.5, 49).
-        Assert.Equal(0.1, Math.Sqrt((grade.AlignmentPoint.X - 97.5) ^ 2 + (grade.AlignmentPoint.Y - 49) ^ 2), 6)
+        ' Half a text height off the midpoint (97.5, 49), along the line's normal.
+        AssertPoint(97.5 - 0.1 * Math.Sin(grade.Rotation), 49 + 0.1 * Math.Cos(grade.Rotation), grade.AlignmentPoint)
         Assert.Equal({"{", "車線", "Crown", "法面", "Daylight", "}", "{", "0", "-5"}, XData(grade, "AeccJpDimDefine").Take(9))
     End Sub
 
