@@ -603,6 +603,8 @@ EndSub:
             inCombo.Items.Add(oaeccCor.Name)
 
         Next
+        ' With no corridor in the drawing, the list stays empty and nothing is selected.
+        If inCombo.Items.Count = 0 Then Exit Sub
         Dim nIndex As Integer = 0
         ' The previous name is restored by exact match. An unknown name falls back to the first
         ' corridor.

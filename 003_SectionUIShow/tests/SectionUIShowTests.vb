@@ -177,6 +177,10 @@ Public Class SectionUIShowTests
         Assert.Equal({"310", "0"}, XData(views("422"), "AeccJpSectionView"))
         ' The filter keeps section views only.
         Assert.Empty(db.Objects.OfType(Of DBText)().Single(Function(t) t.HandleText = "200").XData.Where(Function(x) x.Value = "AeccJpSectionView"))
+        ' A drawing without corridors opens the dialog with an empty list.
+        HostRun.Run(Nothing, Plugin, {"AECCJPSECTIONDIMSTYLEOVERWRITE"},
+                    New DialogStep("frmStyleOverwirte", Sub(f) corridors = HostRun.Find(Of ComboBox)(f, "ComboBox1").Items.Cast(Of String)().ToArray()))
+        Assert.Empty(corridors)
     End Sub
 
     <Fact>
