@@ -785,6 +785,8 @@ NoMtext:
                        rwCodeStr = "回転軸位置" Or rwCodeStr = "内側路肩" Or _
                        rwCodeStr.IndexOf("車線") = 0 Then
                         drwCodes(acad3Ddoc, acadModel, ptAy, rwCode, rwOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        ' The point's whole stack is drawn once, however many of its codes match.
+                        Exit For
                     End If
                 Next
 
