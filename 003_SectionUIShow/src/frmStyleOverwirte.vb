@@ -106,10 +106,12 @@ Partial Public Class frmStyleOverwirte
         DataArray(2) = 1
 
         ' Setting XData for an application name replaces that application's earlier values on the
-        ' entity.
+        ' entity. A view that cannot take it is left as it was, and the user is told.
+        Err.Clear()
         For Each ent In outSS
             ent.SetXData(TypeArray, DataArray)
         Next
+        If Err.Number <> 0 Then MsgBox("拡張データの書き込みに失敗しました。", MsgBoxStyle.Critical, Me.Text)
 
     End Sub
 
@@ -155,9 +157,11 @@ Partial Public Class frmStyleOverwirte
         TypeArray(2) = 1070
         DataArray(2) = 0
 
+        Err.Clear()
         For Each ent In outSS
             ent.SetXData(TypeArray, DataArray)
         Next
+        If Err.Number <> 0 Then MsgBox("拡張データの書き込みに失敗しました。", MsgBoxStyle.Critical, Me.Text)
 
     End Sub
 
