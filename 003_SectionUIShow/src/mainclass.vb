@@ -49,6 +49,7 @@ Public Class mainclass
 
             sRegKey = regApp.GetValue("LOADER")
             regbuf = regApp.GetValue("LOADER")
+            regApp.Close()
         Catch
             oUtil.Prompt(vbCrLf & "レジストリの取得に失敗しました.")
             Return
@@ -559,7 +560,7 @@ EndSub:
             Next
         End With
         If ssName <> "" Then
-            inCombo.SelectedValue = ssName
+            inCombo.SelectedItem = ssName
         Else
             inCombo.SelectedIndex = 0
         End If
