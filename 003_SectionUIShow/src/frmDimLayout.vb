@@ -615,8 +615,8 @@ NoMtext:
         With acadText2
             .Alignment = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentBottomCenter
             .TextAlignmentPoint = leaderpt
-            ' The rotation pivots on the midpoint, not on leaderpt.
-            .Rotate(ptA, LineAngle)
+            ' The rotation pivots on leaderpt, so the text keeps its offset along the line's normal.
+            .Rotate(leaderpt, LineAngle)
             .Update()
         End With
 
@@ -785,6 +785,8 @@ NoMtext:
                        rwCodeStr = "回転軸位置" Or rwCodeStr = "内側路肩" Or _
                        rwCodeStr.IndexOf("車線") = 0 Then
                         drwCodes(acad3Ddoc, acadModel, ptAy, rwCode, rwOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        ' The point's whole stack is drawn once, however many of its codes match.
+                        Exit For
                     End If
                 Next
 

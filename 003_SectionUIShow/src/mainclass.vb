@@ -49,6 +49,7 @@ Public Class mainclass
 
             sRegKey = regApp.GetValue("LOADER")
             regbuf = regApp.GetValue("LOADER")
+            regApp.Close()
         Catch
             oUtil.Prompt(vbCrLf & "レジストリの取得に失敗しました.")
             Return
@@ -559,7 +560,7 @@ EndSub:
             Next
         End With
         If ssName <> "" Then
-            inCombo.SelectedValue = ssName
+            inCombo.SelectedItem = ssName
         Else
             inCombo.SelectedIndex = 0
         End If
@@ -603,6 +604,8 @@ EndSub:
             inCombo.Items.Add(oaeccCor.Name)
 
         Next
+        ' With no corridor in the drawing, the list stays empty and nothing is selected.
+        If inCombo.Items.Count = 0 Then Exit Sub
         Dim nIndex As Integer = 0
         ' The previous name is restored by exact match. An unknown name falls back to the first
         ' corridor.
