@@ -53,7 +53,7 @@ Public Class ShowListForm
                     '--既存報告書フォルダ名取得
                     ReDim sXmlProp(0)
                     sXmlProp(0) = "報告書フォルダ名"
-                    If XnlCreate() = False Then
+                    If XnlCreate() = False OrElse sXml.Count = 0 Then
                         Me.Close()
                         Exit Sub
                     End If
@@ -145,14 +145,20 @@ Public Class ShowListForm
         Dim dirname As String
         Dim ss As Boolean
 
+        ' A double-click on the column header gives row -1, which names no file.
+        If e.RowIndex < 0 Then Exit Sub
+
         'ファイル名取得
         fn = CStr(ListGridView.Rows(e.RowIndex).Cells(0).Value)
-        ' Column 0 holds the file name in every mode. It is resolved against the folder part of
-        ' CurrentFile.
-        dirname = CurrentFile.Remove(CurrentFile.LastIndexOf("\") + 1)
+        ' Column 0 holds the file name in every mode. It is looked for in the folder of each path
+        ' of CurrentFile, e.g. "D:\x\y.XML,E:\x\y.XML" gives "D:\x\,E:\x\".
+        dirname = ""
+        For Each sFile As String In CurrentFile.Split(","c)
+            dirname = dirname + sFile.Remove(sFile.LastIndexOf("\") + 1) + ","
+        Next
 
         If fn <> "" Then
-            ss = Set_BaseMap.DoChkFileExist(dirname + fn, True, True)
+            ss = Set_BaseMap.DoChkFileExist(Set_BaseMap.JoinFilePath(dirname.TrimEnd(","c), fn), True, True)
         End If
 
     End Sub
@@ -184,37 +190,42 @@ Public Class ShowListForm
         Dim ssXml() As String = New String(sXmlProp.Length - 1) {}
 
         Dim ret As String
-        Do
-            ret = XmlRead(reader, ssXml)
-            If ret = "XML_DATA_NOTHING" Then
-                Exit Do
-            End If
-            If CurrentCom = "コア写真" Then
-                ' The serial is compared numerically with CurrentId, so "02" matches 2.
-                If ssXml(3) = CurrentId Then
-                    Dim s1(2) As String
-                    s1(0) = ssXml(0)
-                    s1(1) = ssXml(1)
-                    s1(2) = ssXml(2)
+        ' Finally closes the reader when a record fails to read, as XmlRead does at the end.
+        Try
+            Do
+                ret = XmlRead(reader, ssXml)
+                If ret = "XML_DATA_NOTHING" Then
+                    Exit Do
+                End If
+                If CurrentCom = "コア写真" Then
+                    ' The serial is compared numerically with CurrentId, so "02" matches 2.
+                    If ssXml(3) = CurrentId Then
+                        Dim s1(2) As String
+                        s1(0) = ssXml(0)
+                        s1(1) = ssXml(1)
+                        s1(2) = ssXml(2)
+
+                        sXml.Add(s1)
+                    End If
+                Else
+                    ' A copy is needed because ssXml is cleared and reused below. Otherwise every
+                    ' entry would share one array.
+                    Dim s1(ssXml.Length - 1) As String
+                    ssXml.CopyTo(s1, 0)
 
                     sXml.Add(s1)
                 End If
-            Else
-                ' A copy is needed because ssXml is cleared and reused below. Otherwise every
-                ' entry would share one array.
-                Dim s1(ssXml.Length - 1) As String
-                ssXml.CopyTo(s1, 0)
 
-                sXml.Add(s1)
-            End If
+                ' Fields missing from the next record stay Nothing instead of keeping old values.
+                Array.Clear(ssXml, 0, ssXml.Length)
 
-            ' Fields missing from the next record stay Nothing instead of keeping old values.
-            Array.Clear(ssXml, 0, ssXml.Length)
-
-            If ret = "XML_READER_CLOSE" Then
-                Exit Do
-            End If
-        Loop
+                If ret = "XML_READER_CLOSE" Then
+                    Exit Do
+                End If
+            Loop
+        Finally
+            reader.Close()
+        End Try
 
         Return True
     End Function

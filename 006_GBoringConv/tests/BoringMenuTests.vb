@@ -36,6 +36,11 @@ Public Class BoringMenuTests
                                     End Sub)
     End Function
 
+    ''' <summary>Double-clicks the first cell of a grid's row.</summary>
+    Private Shared Sub DoubleClick(view As DataGridView, row As Integer)
+        view.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(0, row)})
+    End Sub
+
     <Fact>
     Public Sub PublishWritesAPlacemarkPerBoring()
         Dim kml = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".kml")
@@ -62,7 +67,7 @@ Public Class BoringMenuTests
                                                For i = 0 To view.RowCount - 1
                                                    rows.Add(GBoringConvTests.Row(view, i))
                                                Next
-                                               view.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New DataGridViewCellEventArgs(0, 0)})
+                                               DoubleClick(view, 0)
                                                f.Close()
                                            End Sub),
             GBoringConvTests.Message(opening))
@@ -70,6 +75,36 @@ Public Class BoringMenuTests
         Assert.Equal({"CP010002.JPG", "5.00", "10.00"}, rows(1))
         Assert.Equal(2, rows.Count)
         Assert.StartsWith("ファイル（" & GBoringConvTests.Delivery & "BORING\PIC\CP010001.JPG)を開くことができません。", opening.Single())
+    End Sub
+
+    <Fact>
+    Public Sub CorePhotosOfATwoDiscDeliveryOpenThePhotoFromTheDiscs()
+        ' Disc 1 of 2 holds the borings and their photos, disc 2 only its INDEX_D.XML.
+        Dim source = HostRun.Data("delivery"), work = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        For Each f In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+            Dim copy = Path.Combine(work, "disc1") & f.Substring(source.Length)
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            File.Copy(f, copy)
+        Next
+        Directory.CreateDirectory(Path.Combine(work, "disc2"))
+        Dim index = File.ReadAllText(Path.Combine(source, "INDEX_D.XML")).Replace("<メディア総枚数>1<", "<メディア総枚数>2<")
+        File.WriteAllText(Path.Combine(work, "disc1", "INDEX_D.XML"), index)
+        File.WriteAllText(Path.Combine(work, "disc2", "INDEX_D.XML"), index.Replace("<メディア番号>1<", "<メディア番号>2<"))
+        Dim disc1 = GBoringConvTests.HostPath(Path.Combine(work, "disc1")) & "\", opening As New List(Of String)
+        HostRun.Run(Nothing, GBoringConvTests.Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
+                    Conv.CreateAndAdd(disc1,
+                                      New DialogStep("Dialog1", Sub(f) GBoringConvTests.Click(f, "Button_Add")),
+                                      New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, GBoringConvTests.HostPath(Path.Combine(work, "disc2", "INDEX_D.XML")))),
+                                      New DialogStep("Dialog1", Sub(f) GBoringConvTests.Click(f, "Button_Update")),
+                                      New DialogStep("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes),
+                                      New DialogStep("Dialog1", Sub(f) HostRun.Type("SELECT", Boring(1), "CONTEXTMENU", "3")),
+                                      New DialogStep("ShowListForm", Sub(f)
+                                                                         DoubleClick(HostRun.Find(Of DataGridView)(f, "ListGridView"), 0)
+                                                                         f.Close()
+                                                                     End Sub),
+                                      GBoringConvTests.Message(opening)))
+        ' The photo is looked for in each disc's folder, not beside the first disc's list file.
+        Assert.StartsWith("ファイル（" & disc1 & "BORING\PIC\CP010001.JPG,", opening.Single())
     End Sub
 
     <Fact>
