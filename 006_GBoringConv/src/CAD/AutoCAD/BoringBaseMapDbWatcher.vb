@@ -83,9 +83,8 @@ Namespace CAD.AutoCAD
         End Sub
 
         Private Sub ObjectErased(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.DatabaseServices.ObjectErasedEventArgs)
-            ' ObjectErased is also raised on unerase. e.Erased is not checked, so those ids are
-            ' recorded as well.
-            _acRemovedOIds.Add(e.DBObject.ObjectId)
+            ' ObjectErased is also raised on unerase, with e.Erased False; only erases are recorded.
+            If e.Erased Then _acRemovedOIds.Add(e.DBObject.ObjectId)
         End Sub
 
         Private Sub ObjectReappended(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.DatabaseServices.ObjectEventArgs)
@@ -100,7 +99,7 @@ Namespace CAD.AutoCAD
         Private Sub SendCommandCancelled(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.CommandEventArgs)
             ' _sCommand is always set here because these handlers are attached only by
             ' SendStringToExecute.
-            If _sCommand.Equals(e.GlobalCommandName) Then
+            If e.GlobalCommandName.Contains(Trim(_sCommand.Replace("_", ""))) Then
                 RemoveDocumentHandler(_acDocument)
                 Stop_()
                 RaiseEvent CommandEnded(Me, New GrmaCommandEventArgs(False, True, e.GlobalCommandName))
@@ -119,7 +118,7 @@ Namespace CAD.AutoCAD
         End Sub
 
         Private Sub SendCommandFailed(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.CommandEventArgs)
-            If _sCommand.Equals(e.GlobalCommandName) Then
+            If e.GlobalCommandName.Contains(Trim(_sCommand.Replace("_", ""))) Then
                 RemoveDocumentHandler(_acDocument)
                 Stop_()
                 RaiseEvent CommandEnded(Me, New GrmaCommandEventArgs(True, False, e.GlobalCommandName))
@@ -135,9 +134,8 @@ Namespace CAD.AutoCAD
                                               ByVal activate As Boolean, _
                                               ByVal wrapUpInactiveDoc As Boolean, _
                                               ByVal echoCommand As Boolean)
-            ' Stored upper-cased. Cancel and failure compare it exactly with GlobalCommandName. A
-            ' normal end uses Contains after removing underscores, so "_LINE" matches "LINE" or
-            ' any name containing it.
+            ' Stored upper-cased. An end, cancel or failure matches by Contains after removing
+            ' underscores and spaces at the ends, so "_LINE" matches "LINE" or any name containing it.
             _sCommand = command.ToUpper
             AddDocumentHandler(_acDocument)
             Start()
