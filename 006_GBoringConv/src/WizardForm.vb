@@ -224,8 +224,8 @@ Public Class WizardForm
       dbWatcher.Dispose()
       dbWatcher = Nothing
       Dim sWkCntDesc As String = ""
-      ' If reading fails, sWorkCode keeps its previous value and the description stays empty. Step
-      ' 1 is still shown.
+      ' If reading fails, no code is reported, as when GetCoordinate returns "". Step 1 is still
+      ' shown.
       Try
         Dim sWkCntCode As String = Set_BaseMap.GetCoordinate()
         'カレントの座標系を変数へ
@@ -233,6 +233,7 @@ Public Class WizardForm
         '座標系の説明
         sWkCntDesc = Set_BaseMap.GetCoordinateDescription(sWkCntCode)
       Catch ex As Exception
+        sWorkCode = ""
       Finally
 
       End Try
