@@ -130,7 +130,8 @@ Public Module Set_BaseMap
                     "18", _
                     "19"}
     ''' <summary>
-    ''' A boundary value equal to this makes GetCoordinateFromXML return False.
+    ''' A boundary value equal to this makes GetCoordinateFromXML return False and Disp_GoogleEarth
+    ''' refuse the area.
     ''' </summary>
     Private sErrorCoordinate As String = "9999999"
 
@@ -160,7 +161,7 @@ Public Module Set_BaseMap
             Dim ix As Integer
             For ix = 0 To sCrdArray.Length - 1
                 Dim itmp(2) As Integer
-                If ExplodeCoordinateData(sXmlProp(ix), itmp) = True Then
+                If sXmlProp(ix) <> sErrorCoordinate AndAlso ExplodeCoordinateData(sXmlProp(ix), itmp) = True Then
                     ' The same conversion as for the origins; 139, 30, 45 gives 139 + 0.5 + 0.0125
                     ' = 139.5125.
                     sCrdArray(ix) = itmp(0) + itmp(1) / 60 + itmp(2) / 60 / 60
@@ -330,7 +331,12 @@ Public Module Set_BaseMap
                                   "東側境界座標経度", _
                                   "西側境界座標経度"}
         Dim sresult As String
-        sresult = XmlRead(reader, skeyword, sprops, sXmlProp)
+        ' XmlRead closes the reader only at the end of the document; Finally closes it otherwise.
+        Try
+            sresult = XmlRead(reader, skeyword, sprops, sXmlProp)
+        Finally
+            reader.Close()
+        End Try
         ' Only a file with no value at all fails here. Values that are missing stay Nothing,
         ' ExplodeCoordinateData then returns False for them, and so a partial block is rejected
         ' when it is parsed.
@@ -601,41 +607,45 @@ Public Module Set_BaseMap
                 For jLp = 0 To oFeatureReader.GetPropertyCount - 1
                     propertyNames.Add(oFeatureReader.GetPropertyName(jLp))
                 Next jLp
-                While oFeatureReader.ReadNext()
-                    For jLp = 0 To sMapKey.Length - 1
-                        If (propertyNames.Contains(sMapKey(jLp))) Then
-                            skeykoutetudo(jLp) = oFeatureReader.GetString(sMapKey(jLp))
+                ' Finally closes the reader when a feature fails to read as well.
+                Try
+                    While oFeatureReader.ReadNext()
+                        For jLp = 0 To sMapKey.Length - 1
+                            If (propertyNames.Contains(sMapKey(jLp))) Then
+                                skeykoutetudo(jLp) = oFeatureReader.GetString(sMapKey(jLp))
+                            End If
+                        Next jLp
+
+                        i = i + 1
+                        ReDim Preserve sparaPath(i)
+                        ReDim Preserve sBoringname(i)
+                        ReDim Preserve sBoringlayname(i)
+                        ' ReDim Preserve can grow only the last dimension, which is why geometry is
+                        ' held as (coordinate, feature) rather than (feature, coordinate).
+                        ReDim Preserve dpGeom(1, i)
+
+
+                        ' Boringidの取得()
+                        If propertyNames.Contains(sEID) Then
+                            iBoringid = oFeatureReader.GetInt32(sEID)
                         End If
-                    Next jLp
 
-                    i = i + 1
-                    ReDim Preserve sparaPath(i)
-                    ReDim Preserve sBoringname(i)
-                    ReDim Preserve sBoringlayname(i)
-                    ' ReDim Preserve can grow only the last dimension, which is why geometry is
-                    ' held as (coordinate, feature) rather than (feature, coordinate).
-                    ReDim Preserve dpGeom(1, i)
-
-
-                    ' Boringidの取得()
-                    If propertyNames.Contains(sEID) Then
-                        iBoringid = oFeatureReader.GetInt32(sEID)
-                    End If
-
-                    If propertyNames.Contains(sBLName) Then
-                        sBoringname(i) = oFeatureReader.GetString(sBLName)
-                    End If
-                    If propertyNames.Contains(sEName) Then
-                        sBoringlayname(i) = oFeatureReader.GetString(sEName)
-                    End If
-                    ' Row 0 holds longitude (keys 0..2) and row 1 latitude (keys 3..5), the order
-                    ' that KML coordinates use.
-                    dpGeom(0, i) = CDbl(skeykoutetudo(0)) + CDbl(skeykoutetudo(1)) / 60 + CDbl(skeykoutetudo(2)) / 60 / 60
-                    dpGeom(1, i) = CDbl(skeykoutetudo(3)) + CDbl(skeykoutetudo(4)) / 60 + CDbl(skeykoutetudo(5)) / 60 / 60
-                    ' ボーリング名称からPath部分の取得する
-                    sparaPath(i) = GetFilePath(LayerNames(iLp).Replace("ボーリング情報", ""), iBoringid)
-                End While
-                oFeatureReader.Close()
+                        If propertyNames.Contains(sBLName) Then
+                            sBoringname(i) = oFeatureReader.GetString(sBLName)
+                        End If
+                        If propertyNames.Contains(sEName) Then
+                            sBoringlayname(i) = oFeatureReader.GetString(sEName)
+                        End If
+                        ' Row 0 holds longitude (keys 0..2) and row 1 latitude (keys 3..5), the order
+                        ' that KML coordinates use.
+                        dpGeom(0, i) = CDbl(skeykoutetudo(0)) + CDbl(skeykoutetudo(1)) / 60 + CDbl(skeykoutetudo(2)) / 60 / 60
+                        dpGeom(1, i) = CDbl(skeykoutetudo(3)) + CDbl(skeykoutetudo(4)) / 60 + CDbl(skeykoutetudo(5)) / 60 / 60
+                        ' ボーリング名称からPath部分の取得する
+                        sparaPath(i) = GetFilePath(LayerNames(iLp).Replace("ボーリング情報", ""), iBoringid)
+                    End While
+                Finally
+                    oFeatureReader.Close()
+                End Try
             Next iLp
 
             ' KMLファイルの出力
@@ -646,9 +656,11 @@ Public Module Set_BaseMap
 
             Dim Msg As String = "KMLファイル " & skmlname & " を作成しました。"
             AcApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(Msg)
+            Publish_GoogleEarth = True
 
             DoChkFileExist(skmlname, True, True)
         Catch ex As Exception
+            MsgBox("パブリッシュできませんでした。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "パブリッシュ エラー")
         Finally
             myDocLock.Dispose()
         End Try
@@ -812,12 +824,16 @@ Public Module Set_BaseMap
             oFeatureReader = oFeatureService.SelectFeatures(oResId, sFCName, myQuery)
 
             Dim sPath As String = ""
-            ' If several rows match, the last one read wins.
-            While oFeatureReader.ReadNext()
-                id = oFeatureReader.GetInt32("id")
-                sPath = oFeatureReader.GetString("path")
-            End While
-            oFeatureReader.Close()
+            ' If several rows match, the last one read wins. Finally closes the reader when a row
+            ' fails to read as well.
+            Try
+                While oFeatureReader.ReadNext()
+                    id = oFeatureReader.GetInt32("id")
+                    sPath = oFeatureReader.GetString("path")
+                End While
+            Finally
+                oFeatureReader.Close()
+            End Try
             Return sPath
 
 
