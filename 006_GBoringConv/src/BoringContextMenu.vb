@@ -548,23 +548,26 @@ Public Class BoringContextMenu
 				' 0 reads only the sequence number and the id.
 				Dim sProperty As String = BoringInfo(iMode + 1)
 
-				' If the filter matches several rows, the values of the last row win.
-				While featureReader.ReadNext()
-					'ボーリング連番を取る
-					If strTemp.Contains(BoringInfo(0)) Then sProp1 = featureReader.GetInt32(BoringInfo(0))
-					'電子納品情報のidを取る
-					If strTemp.Contains(BoringInfo(1)) Then id = featureReader.GetInt32(BoringInfo(1))
+				' If the filter matches several rows, the values of the last row win. Finally
+				' closes the reader when a value fails to read as well.
+				Try
+					While featureReader.ReadNext()
+						'ボーリング連番を取る
+						If strTemp.Contains(BoringInfo(0)) Then sProp1 = featureReader.GetInt32(BoringInfo(0))
+						'電子納品情報のidを取る
+						If strTemp.Contains(BoringInfo(1)) Then id = featureReader.GetInt32(BoringInfo(1))
 
-					' Mode 3 reads the photo count as Int32 into the String sProp. The Popup
-					' handler turns it back into a number with Val.
-					If iMode = 3 And strTemp.Contains(sProperty) Then
-						sProp = featureReader.GetInt32(sProperty)
-					ElseIf iMode > 0 And strTemp.Contains(sProperty) Then
-						sProp = featureReader.GetString(sProperty)
-					End If
-				End While
-
-				featureReader.Close()
+						' Mode 3 reads the photo count as Int32 into the String sProp. The Popup
+						' handler turns it back into a number with Val.
+						If iMode = 3 And strTemp.Contains(sProperty) Then
+							sProp = featureReader.GetInt32(sProperty)
+						ElseIf iMode > 0 And strTemp.Contains(sProperty) Then
+							sProp = featureReader.GetString(sProperty)
+						End If
+					End While
+				Finally
+					featureReader.Close()
+				End Try
 
 				Return True
 			End If
@@ -607,15 +610,17 @@ Public Class BoringContextMenu
 			Dim spath As String = ""
 
 			' When no row matches, the path stays empty. Any exception also ends with an empty
-			' path.
-			While featureReader.ReadNext()
+			' path, and Finally closes the reader.
+			Try
+				While featureReader.ReadNext()
 
 
-				id = featureReader.GetInt32("id") '電子納品情報のidを取る
-				spath = featureReader.GetString("path")
-			End While
-
-			featureReader.Close()
+					id = featureReader.GetInt32("id") '電子納品情報のidを取る
+					spath = featureReader.GetString("path")
+				End While
+			Finally
+				featureReader.Close()
+			End Try
 
 			path = spath
 

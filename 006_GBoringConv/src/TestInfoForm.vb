@@ -140,33 +140,38 @@ Public Class TestInfoForm
         Dim s() As String
         ReDim s(sXmlProp.Length - 1)
         Dim rdr As String
-        Do
-            rdr = XmlRead(xmlr, s)
-            ' Nothing was read before the end of the document, so no row is added.
-            If rdr = "XML_DATA_NOTHING" Then
-                Exit Do
-            End If
-            If bPSLY Then
-                Dim s2() As String
-                ReDim s2(s.Length - 1)
-                ' Copy before adding, since s is cleared and reused for the next record while sXml
-                ' keeps the reference.
-                s.CopyTo(s2, 0)
-                s2(0) = sKeyWord
-                sXml.Add(s2)
-            Else
-                Dim s2() As String
-                ReDim s2(s.Length - 1)
-                s.CopyTo(s2, 0)
-                sXml.Add(s2)
-            End If
-            ' Clearing keeps fields absent from the next record empty instead of carrying values
-            ' over.
-            Array.Clear(s, 0, s.Length)
-            If rdr = "XML_READER_CLOSE" Then
-                Exit Do
-            End If
-        Loop
+        ' Finally closes the reader when a record fails to read, as XmlRead does at the end.
+        Try
+            Do
+                rdr = XmlRead(xmlr, s)
+                ' Nothing was read before the end of the document, so no row is added.
+                If rdr = "XML_DATA_NOTHING" Then
+                    Exit Do
+                End If
+                If bPSLY Then
+                    Dim s2() As String
+                    ReDim s2(s.Length - 1)
+                    ' Copy before adding, since s is cleared and reused for the next record while sXml
+                    ' keeps the reference.
+                    s.CopyTo(s2, 0)
+                    s2(0) = sKeyWord
+                    sXml.Add(s2)
+                Else
+                    Dim s2() As String
+                    ReDim s2(s.Length - 1)
+                    s.CopyTo(s2, 0)
+                    sXml.Add(s2)
+                End If
+                ' Clearing keeps fields absent from the next record empty instead of carrying values
+                ' over.
+                Array.Clear(s, 0, s.Length)
+                If rdr = "XML_READER_CLOSE" Then
+                    Exit Do
+                End If
+            Loop
+        Finally
+            xmlr.Close()
+        End Try
         Return True
     End Function
 
