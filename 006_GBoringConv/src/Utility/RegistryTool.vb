@@ -20,21 +20,25 @@ Public Class RegistryTool
         Try
             regA = Registry.CurrentUser.OpenSubKey("Software\Autodesk\AutoCAD")
             ACADregCurVer1 = regA.GetValue("CurVer")
+            regA.Close()
 
             regA = Registry.CurrentUser.OpenSubKey("Software\Autodesk\AutoCAD\" + _
                                                                ACADregCurVer1)
 
             ACADregCurVer2 = regA.GetValue("CurVer")
+            regA.Close()
 
             regA = Registry.LocalMachine.OpenSubKey("Software\Autodesk\AutoCAD\" + _
                                                                 ACADregCurVer1 + "\" + _
                                                                 ACADregCurVer2)
             ACADregLocation = regA.GetValue("AcadLocation")
+            regA.Close()
 
             regA = Registry.LocalMachine.OpenSubKey("Software\Autodesk\AutoCAD\" + _
                                                     ACADregCurVer1 + "\" + _
                                                     ACADregCurVer2)
             ACADregProductName = regA.GetValue("ProductName")
+            regA.Close()
 
 
             regA = Registry.CurrentUser.OpenSubKey("Software\Autodesk\AutoCAD\" + _
@@ -42,6 +46,7 @@ Public Class RegistryTool
                                                     ACADregCurVer2 + "\Profiles")
 
             ACADCurrentProfileName = regA.GetValue("")
+            regA.Close()
 
             Return True
 
