@@ -63,7 +63,7 @@ Public Class GBoringConvTests
 
     <Fact>
     Public Sub UpdateFillsTheSdfAndConnectsItToTheMap()
-        Dim listed As String = Nothing, delivered As String() = Nothing
+        Dim listed As String = Nothing, delivered As String() = Nothing, second = HostPath(Path.Combine(Work, "FDO_2.sdf"))
         Dim run = HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
                               UpdateAndConnect(New DialogStep("Dialog1", Sub(f)
                                                                              Click(f, "Button_Close")
@@ -72,8 +72,14 @@ Public Class GBoringConvTests
                                                New DialogStep("Dialog1", Sub(f)
                                                                              listed = CStr(HostRun.Find(Of DataGridView)(f, "DataGridView1").Rows(0).Cells(0).Value)
                                                                              delivered = Row(HostRun.Find(Of DataGridView)(f, "DataGridView2"), 0)
-                                                                         End Sub)))
+                                                                             Click(f, "Button_Create")
+                                                                         End Sub),
+                                               New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, second)),
+                                               New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
+                                               Message(New List(Of String))))
         Assert.Contains("SDFファイル " & Sdf & " を更新しました。", run.Output)
+        ' SDF更新 after SDF作成 writes the new SDF; FDO_1 keeps its records (below).
+        Assert.Contains("SDFファイル " & second & " を更新しました。", run.Output)
         Dim borings = Features("ボーリング情報_FDO_1")
         Assert.Equal({"B-1", "B-2"}, borings.Select(Function(b) b("ボーリング名")))
         Assert.Equal({"新測地系", "旧測地系"}, borings.Select(Function(b) b("測地系")))
@@ -201,6 +207,66 @@ Public Class GBoringConvTests
                     CreateAndAdd(disc, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")), Message(messages)))
         Assert.Equal("メディア枚数が不足しています。SDFファイルを更新できません。", messages.Single())
         Assert.Empty(Features("電子納品情報_FDO_1"))
+    End Sub
+
+    ''' <summary>Then BORING\BORING.XML in that folder, a copy of the example's with one text replaced.</summary>
+    Private Sub BoringWith(folder As String, text As String, replacement As String)
+        Dim dir = Path.Combine(Work, folder, "BORING")
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "BORING.XML"), File.ReadAllText(HostRun.Data("delivery/BORING/BORING.XML")).Replace(text, replacement))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateTakesEachFoldersOwnIndexAndEmptyElements()
+        ' Folder a: no contractor and no log file for B-1; folder b: another delivery with no BORING.XML.
+        Dim a = IndexWith("a", "<受注者名>見本地質株式会社</受注者名>", "<受注者名/>")
+        BoringWith("a", "<電子柱状図ファイル名>BRL0001.PDF</電子柱状図ファイル名>", "<電子柱状図ファイル名/>")
+        Dim b = IndexWith("b", "見本", "別")
+        HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
+                    CreateAndAdd(a, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Add")),
+                                 New DialogStep("DialogForm", Sub(f) HostRun.ChooseFile(f, b & "INDEX_D.XML")),
+                                 New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")),
+                                 Message(New List(Of String))))
+        Dim borings = Features("ボーリング情報_FDO_1")
+        Assert.Equal({"", "BRD0001.P21"}, {borings(0)("電子柱状図ファイル名"), borings(0)("電子簡略柱状図ファイル名")})
+        Assert.Equal({"", ""}, borings.Select(Function(x) x("受注者名")))
+        Dim records = Features("電子納品情報_FDO_1")
+        Assert.Equal({"見本川堤防地質調査業務", "別川堤防地質調査業務"}, records.Select(Function(r) r("業務名称")))
+        Assert.Equal({"", "別地質株式会社"}, records.Select(Function(r) r("受注者名")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateSaysWhenItFailsPartWay()
+        Dim messages As New List(Of String)
+        Dim cut = IndexWith("cut", "<", "<")
+        BoringWith("cut", "</地質情報管理ファイル>", "")
+        Dim run = HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
+                              CreateAndAdd(cut, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")), Message(messages)))
+        Assert.StartsWith("SDFファイルを更新できませんでした。", messages.Single())
+        Assert.DoesNotContain("を更新しました。", run.Output)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectMakesLayersForLinesAreasAndMixedGeometry()
+        Dim layers As New List(Of String)
+        ' Before SDF更新 the SDF's two classes are set to other geometry kinds: lines and areas, then
+        ' points or lines and all kinds.
+        For Each kinds In {({"2", "4"}), ({"3", "7"})}
+            Dim geometry = kinds
+            File.Delete(Sdf)
+            HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
+                        CreateAndAdd(Delivery, New DialogStep("Dialog1", Sub(f)
+                                                                              Dim doc = XDocument.Load(Sdf)
+                                                                              Dim properties = doc.Descendants("Property").Where(Function(p) p.@type = "Geometry").ToList()
+                                                                              properties(0).@geometryTypes = geometry(0)
+                                                                              properties(1).@geometryTypes = geometry(1)
+                                                                              doc.Save(Sdf)
+                                                                              Click(f, "Button_Update")
+                                                                          End Sub),
+                                     New DialogStep("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes),
+                                     New DialogStep("Dialog1", Sub(f) layers.Add(String.Join(",", Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers().Select(Function(l) l.Name))))))
+        Next
+        Assert.Equal({"ボーリング情報_FDO_1,電子納品情報_FDO_1", "ボーリング情報_FDO_1,電子納品情報_FDO_1"}, layers)
     End Sub
 
     <Fact>
