@@ -987,6 +987,7 @@ Public Class Dialog1
 
             Return bReturn
         Catch ex As Exception
+            MsgBox("SDFファイルを更新できませんでした。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SDFファイルの更新")
             Return False
         End Try
     End Function
@@ -1161,11 +1162,12 @@ Public Class Dialog1
             End If
 
             ' The order matters. The shown list is saved under the old row before SetForm rebuilds
-            ' the grid. The new file is added last and is not re-sorted, so it ends up on the
-            ' selected last row. SchemaNo is set to 1 before SdfCreate names the schema.
+            ' the grid. The new file is added last and is not re-sorted, so its row, the last one
+            ' filled, is made current. SchemaNo is set to 1 before SdfCreate names the schema.
             SDFList.Add(fName)
             Call SaveImpData(iCurrentRow)
             Call SetForm()
+            DataGridView1.CurrentCell = DataGridView1.Rows(SDFList.Count - 1).Cells(0)
             iCurrentRow = DataGridView1.CurrentRow.Index
             Call ClearCell(DataGridView2)
             SchemaNo = 1
