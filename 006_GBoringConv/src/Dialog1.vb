@@ -734,16 +734,16 @@ Public Class Dialog1
 
                     ' The folder is joined directly with the relative XML paths, so cell 3 must
                     ' end with a backslash, as the IndexPath stored by Button_Add_Click does.
+                    XmlIndexRead(DataGridView2.Rows(iCount).Cells(3).Value + XmlIndexFile)
+
+                    ElemName2(0, 2) = Format(IdNo)
+
+                    ' 業務略称 comes from the editable grid column, not from INDEX_D.xml.
+                    ElemName2(2, 2) = DataGridView2.Rows(iCount).Cells(1).Value
                     If System.IO.File.Exists(DataGridView2.Rows(iCount).Cells(3).Value + XmlBoringFile) Then
 
                         Dim Xmlreader As XmlReader
                         Xmlreader = XnlCreate(DataGridView2.Rows(iCount).Cells(3).Value + XmlBoringFile)
-                        XmlIndexRead(DataGridView2.Rows(iCount).Cells(3).Value + XmlIndexFile)
-
-                        ElemName2(0, 2) = Format(IdNo)
-
-                        ' 業務略称 comes from the editable grid column, not from INDEX_D.xml.
-                        ElemName2(2, 2) = DataGridView2.Rows(iCount).Cells(1).Value
                         ' ReDim to -1 gives an empty array with UBound -1, so ReDim Preserve in
                         ' XmlPicRead can grow it from index 0.
                         ReDim COREPIC(-1)
