@@ -329,7 +329,7 @@ Public Class Dialog1
                     If reader.IsEmptyElement Then
                         For i = 0 To UBound(ElemName2)
                             If reader.Name = ElemName2(i, 0) Then
-                                reader.ReadEndElement()
+                                sTxt = ""
                                 ElemName2(i, 2) = sTxt
                                 Exit For
                             End If
