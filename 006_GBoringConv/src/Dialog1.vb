@@ -424,9 +424,12 @@ Public Class Dialog1
             If reader.IsStartElement Then
                 For i = 0 To UBound(ElemName1)
                     If reader.Name = ElemName1(i, 0) Then
-                        reader.Read()
-                        reader.IsStartElement()
-                        sTxt = reader.ReadString
+                        sTxt = ""
+                        If Not reader.IsEmptyElement Then
+                            reader.Read()
+                            reader.IsStartElement()
+                            sTxt = reader.ReadString
+                        End If
                         ElemName1(i, 2) = sTxt
                         isStart = True
                         Exit For
