@@ -225,7 +225,7 @@ Public Module Connection
            ' A layer counts as already present only when both its group name and its layer name
            ' match; the same name in another group does not block the add.
            For i = 0 To layers.GetCount - 1
-               If layers.Item(i).GetGroup.Name = groupName AndAlso layers.Item(i).Name = layerName Then
+               If Not IsNothing(layers.Item(i).GetGroup) AndAlso layers.Item(i).GetGroup.Name = groupName AndAlso layers.Item(i).Name = layerName Then
                    isLayer = True
                End If
            Next
