@@ -490,15 +490,19 @@ Public Module Connection
            Dim lineRule As New LayerDefinition.LineRuleType()
            lineRule.Items = New LayerDefinition.StrokeType() {stroke}
            lineRule.Filter = ""
+           Dim lineTypeStyle As New LayerDefinition.LineTypeStyleType
+           lineTypeStyle.LineRule = New LayerDefinition.LineRuleType() {lineRule}
 
            Dim vectorScaleRange As New LayerDefinition.VectorScaleRangeType()
+           vectorScaleRange.Items = New Object(0) {}
            vectorScaleRange.Items(0) = New LayerDefinition.LineRuleType()
-           vectorScaleRange.Items.SetValue(New LayerDefinition.LineRuleType() {lineRule}, 0)
+           vectorScaleRange.Items.SetValue(lineTypeStyle, 0)
            vectorScaleRange.MinScale = 0
            ' A range from 0 to Double.MaxValue makes the style apply at every scale.
            vectorScaleRange.MaxScale = Double.MaxValue
 
            Dim vectorLayerDef As New LayerDefinition.VectorLayerDefinitionType()
+           vectorLayerDef.VectorScaleRange = New LayerDefinition.VectorScaleRangeType(0) {}
            vectorLayerDef.VectorScaleRange(0) = New LayerDefinition.VectorScaleRangeType()
            vectorLayerDef.VectorScaleRange.SetValue(vectorScaleRange, 0)
 
@@ -524,11 +528,15 @@ Public Module Connection
            Dim areaRule As New LayerDefinition.AreaRuleType()
            areaRule.Item = area
            areaRule.LegendLabel = ""
+           Dim areaTypeStyle As New LayerDefinition.AreaTypeStyleType1
+           areaTypeStyle.AreaRule = New LayerDefinition.AreaRuleType() {areaRule}
 
            Dim vectorScaleRange As New LayerDefinition.VectorScaleRangeType
-           vectorScaleRange.Items.SetValue(New LayerDefinition.AreaRuleType() {areaRule}, 0)
+           vectorScaleRange.Items = New Object(0) {}
+           vectorScaleRange.Items.SetValue(areaTypeStyle, 0)
 
            Dim vectorLayerDef As New LayerDefinition.VectorLayerDefinitionType()
+           vectorLayerDef.VectorScaleRange = New LayerDefinition.VectorScaleRangeType(0) {}
            vectorLayerDef.VectorScaleRange.SetValue(vectorScaleRange, 0)
            Return vectorLayerDef
        End Function
@@ -594,14 +602,18 @@ Public Module Connection
            pointTypeStyle.DisplayAsText = False
            pointTypeStyle.AllowOverpost = False
            pointTypeStyle.PointRule = New LayerDefinition.PointRuleType() {pointRule}
+           Dim lineTypeStyle As New LayerDefinition.LineTypeStyleType
+           lineTypeStyle.LineRule = New LayerDefinition.LineRuleType() {lineRule}
+           Dim areaTypeStyle As New LayerDefinition.AreaTypeStyleType1
+           areaTypeStyle.AreaRule = New LayerDefinition.AreaRuleType() {areaRule}
 
            Dim vectorScaleRange As New LayerDefinition.VectorScaleRangeType()
            ' One scale range carries line, area and point rules, so every geometry kind in the
            ' class is drawn; slot 3 stays Nothing.
            vectorScaleRange.Items = New Object(3) {}
            vectorScaleRange.Items(0) = New Object()
-           vectorScaleRange.Items.SetValue(New LayerDefinition.LineRuleType() {lineRule}, 0)
-           vectorScaleRange.Items.SetValue(New LayerDefinition.AreaRuleType() {areaRule}, 1)
+           vectorScaleRange.Items.SetValue(lineTypeStyle, 0)
+           vectorScaleRange.Items.SetValue(areaTypeStyle, 1)
            vectorScaleRange.Items(2) = pointTypeStyle
            vectorScaleRange.MinScale = 0
            vectorScaleRange.MaxScale = Double.MaxValue
