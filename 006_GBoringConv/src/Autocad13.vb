@@ -421,6 +421,7 @@ Public Module Connection
                Case 8
                    'FdoGeometricType_Solid:
                    Debugger.Break()
+                   vectorLayerDef = MakeDefaultStyleForMultiGeometry(defaultColor)
 
                Case Else
                    vectorLayerDef = MakeDefaultStyleForMultiGeometry(defaultColor)
