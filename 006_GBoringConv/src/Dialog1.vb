@@ -313,7 +313,7 @@ Public Class Dialog1
     'index_d.xmlより表示に必要な情報を取得
     Public Sub XmlIndexRead(ByVal fName As String)
         Dim xmlSet As XmlReaderSettings
-        Dim reader As XmlReader
+        Dim reader As XmlReader = Nothing
         Dim sTxt As String
         Dim i As Integer
 
@@ -347,9 +347,10 @@ Public Class Dialog1
                     End If
                 End If
             End While
-            reader.Close()
 
         Catch ex As Exception
+        Finally
+            If Not IsNothing(reader) Then reader.Close()
         End Try
     End Sub
 
