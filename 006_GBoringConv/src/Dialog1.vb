@@ -903,6 +903,8 @@ Public Class Dialog1
                             ' The call is late-bound on Object, so it is resolved at run time.
                             Dim Transform1 As Object = New GBoringConv.Utility.Transformer
                             If (Transform1.GetXYZOnWorkSpace(dValue, dValue1, iZone, pos1) = False) Then
+                                Xmlreader.Close()
+                                oConnection.Close()
                                 Return False
                             End If
 
