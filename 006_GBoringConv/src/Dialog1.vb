@@ -307,6 +307,7 @@ Public Class Dialog1
                 Response.Write(sdfFilePath & " との接続に失敗しました。")
             End If
         Catch ex As Exception
+            MsgBox("SDFファイルを作成できませんでした。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "ファイルエラー")
         End Try
     End Sub
 
