@@ -1468,9 +1468,9 @@ Public Class Dialog1
 
                 ' Takes the text between the "<Value>" after "<Name>File</Name>" and the next
                 ' "</Value>"; 7 is the length of "<Value>". For example,
-                ' "<Name>File</Name><Value>C:\db\FDO_1.sdf</Value>" gives "C:\db\FDO_1.sdf". If a
-                ' layer's source has no such parameter, the search throws and the result for the
-                ' whole map is an empty list.
+                ' "<Name>File</Name><Value>C:\db\FDO_1.sdf</Value>" gives "C:\db\FDO_1.sdf". A
+                ' layer whose source has no such parameter is passed over.
+                If content.IndexOf("<Name>File</Name>") < 0 Then Continue For
                 content = content.Remove(0, content.IndexOf("<Name>File</Name>"))
                 content = content.Remove(0, content.IndexOf("<Value>") + 7)
                 content = content.Remove(content.IndexOf("</Value>"))
