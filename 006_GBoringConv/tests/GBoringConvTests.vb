@@ -238,6 +238,7 @@ Public Class GBoringConvTests
     <Fact>
     Public Sub UpdateSaysWhenItFailsPartWay()
         Dim messages As New List(Of String)
+        ' The example's INDEX_D.XML with a BORING.XML cut short after B-2.
         Dim cut = IndexWith("cut", "<", "<")
         BoringWith("cut", "</地質情報管理ファイル>", "")
         Dim run = HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
