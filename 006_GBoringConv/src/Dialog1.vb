@@ -307,13 +307,14 @@ Public Class Dialog1
                 Response.Write(sdfFilePath & " との接続に失敗しました。")
             End If
         Catch ex As Exception
+            MsgBox("SDFファイルを作成できませんでした。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "ファイルエラー")
         End Try
     End Sub
 
     'index_d.xmlより表示に必要な情報を取得
     Public Sub XmlIndexRead(ByVal fName As String)
         Dim xmlSet As XmlReaderSettings
-        Dim reader As XmlReader
+        Dim reader As XmlReader = Nothing
         Dim sTxt As String
         Dim i As Integer
 
@@ -329,7 +330,7 @@ Public Class Dialog1
                     If reader.IsEmptyElement Then
                         For i = 0 To UBound(ElemName2)
                             If reader.Name = ElemName2(i, 0) Then
-                                reader.ReadEndElement()
+                                sTxt = ""
                                 ElemName2(i, 2) = sTxt
                                 Exit For
                             End If
@@ -347,9 +348,10 @@ Public Class Dialog1
                     End If
                 End If
             End While
-            reader.Close()
 
         Catch ex As Exception
+        Finally
+            If Not IsNothing(reader) Then reader.Close()
         End Try
     End Sub
 
@@ -424,9 +426,12 @@ Public Class Dialog1
             If reader.IsStartElement Then
                 For i = 0 To UBound(ElemName1)
                     If reader.Name = ElemName1(i, 0) Then
-                        reader.Read()
-                        reader.IsStartElement()
-                        sTxt = reader.ReadString
+                        sTxt = ""
+                        If Not reader.IsEmptyElement Then
+                            reader.Read()
+                            reader.IsStartElement()
+                            sTxt = reader.ReadString
+                        End If
                         ElemName1(i, 2) = sTxt
                         isStart = True
                         Exit For
@@ -734,16 +739,16 @@ Public Class Dialog1
 
                     ' The folder is joined directly with the relative XML paths, so cell 3 must
                     ' end with a backslash, as the IndexPath stored by Button_Add_Click does.
+                    XmlIndexRead(DataGridView2.Rows(iCount).Cells(3).Value + XmlIndexFile)
+
+                    ElemName2(0, 2) = Format(IdNo)
+
+                    ' 業務略称 comes from the editable grid column, not from INDEX_D.xml.
+                    ElemName2(2, 2) = DataGridView2.Rows(iCount).Cells(1).Value
                     If System.IO.File.Exists(DataGridView2.Rows(iCount).Cells(3).Value + XmlBoringFile) Then
 
                         Dim Xmlreader As XmlReader
                         Xmlreader = XnlCreate(DataGridView2.Rows(iCount).Cells(3).Value + XmlBoringFile)
-                        XmlIndexRead(DataGridView2.Rows(iCount).Cells(3).Value + XmlIndexFile)
-
-                        ElemName2(0, 2) = Format(IdNo)
-
-                        ' 業務略称 comes from the editable grid column, not from INDEX_D.xml.
-                        ElemName2(2, 2) = DataGridView2.Rows(iCount).Cells(1).Value
                         ' ReDim to -1 gives an empty array with UBound -1, so ReDim Preserve in
                         ' XmlPicRead can grow it from index 0.
                         ReDim COREPIC(-1)
@@ -899,6 +904,8 @@ Public Class Dialog1
                             ' The call is late-bound on Object, so it is resolved at run time.
                             Dim Transform1 As Object = New GBoringConv.Utility.Transformer
                             If (Transform1.GetXYZOnWorkSpace(dValue, dValue1, iZone, pos1) = False) Then
+                                Xmlreader.Close()
+                                oConnection.Close()
                                 Return False
                             End If
 
@@ -987,6 +994,7 @@ Public Class Dialog1
 
             Return bReturn
         Catch ex As Exception
+            MsgBox("SDFファイルを更新できませんでした。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SDFファイルの更新")
             Return False
         End Try
     End Function
@@ -1161,11 +1169,12 @@ Public Class Dialog1
             End If
 
             ' The order matters. The shown list is saved under the old row before SetForm rebuilds
-            ' the grid. The new file is added last and is not re-sorted, so it ends up on the
-            ' selected last row. SchemaNo is set to 1 before SdfCreate names the schema.
+            ' the grid. The new file is added last and is not re-sorted, so its row, the last one
+            ' filled, is made current. SchemaNo is set to 1 before SdfCreate names the schema.
             SDFList.Add(fName)
             Call SaveImpData(iCurrentRow)
             Call SetForm()
+            DataGridView1.CurrentCell = DataGridView1.Rows(SDFList.Count - 1).Cells(0)
             iCurrentRow = DataGridView1.CurrentRow.Index
             Call ClearCell(DataGridView2)
             SchemaNo = 1
@@ -1459,9 +1468,9 @@ Public Class Dialog1
 
                 ' Takes the text between the "<Value>" after "<Name>File</Name>" and the next
                 ' "</Value>"; 7 is the length of "<Value>". For example,
-                ' "<Name>File</Name><Value>C:\db\FDO_1.sdf</Value>" gives "C:\db\FDO_1.sdf". If a
-                ' layer's source has no such parameter, the search throws and the result for the
-                ' whole map is an empty list.
+                ' "<Name>File</Name><Value>C:\db\FDO_1.sdf</Value>" gives "C:\db\FDO_1.sdf". A
+                ' layer whose source has no such parameter is passed over.
+                If content.IndexOf("<Name>File</Name>") < 0 Then Continue For
                 content = content.Remove(0, content.IndexOf("<Name>File</Name>"))
                 content = content.Remove(0, content.IndexOf("<Value>") + 7)
                 content = content.Remove(content.IndexOf("</Value>"))
