@@ -162,13 +162,22 @@ Public Class dmloader
 
         '■ ポイント1をユーザー指定で取得
         Dim vPoint1 As Object
-        vPoint1 = clsAcadUtility.GetPoint(, "ポイント１" & ">")
+        ' A cancelled prompt throws; the command then ends with nothing drawn.
+        Try
+            vPoint1 = clsAcadUtility.GetPoint(, "ポイント１" & ">")
+        Catch ex As System.Runtime.InteropServices.COMException
+            Exit Sub
+        End Try
 
         '■ ポイント2をユーザー指定で取得
         Dim vPoint2 As Object
         ' Passing the first point as the base point shows a rubber-band line while the second
         ' point is picked.
-        vPoint2 = clsAcadUtility.GetPoint(vPoint1, "ポイント２" & ">")
+        Try
+            vPoint2 = clsAcadUtility.GetPoint(vPoint1, "ポイント２" & ">")
+        Catch ex As System.Runtime.InteropServices.COMException
+            Exit Sub
+        End Try
 
         '■ 線の設定
         Dim objAcadLine As AcadLine
@@ -206,13 +215,19 @@ Public Class dmloader
 
         '■ 挿入点をユーザー指定で取得
         Dim vPoint1 As Object
-        vPoint1 = clsAcadUtility.GetPoint(, "ポイント１" & ">")
+        ' A cancelled prompt throws; the command then ends with nothing inserted.
+        Try
+            vPoint1 = clsAcadUtility.GetPoint(, "ポイント１" & ">")
+        Catch ex As System.Runtime.InteropServices.COMException
+            Exit Sub
+        End Try
+        ' The layer is created first when the drawing lacks it.
+        CheckLayer("dm建物記号")
         Dim block As AcadBlockReference
         ' "352100" must resolve as a block for the insert to succeed.
         block = objAcadModelSpace.InsertBlock(vPoint1, "352100", 1, 1, 1, 0)
 
         With block
-            ' This command does not create the layer.
             .Layer = "dm建物記号"
         End With
         MsgBox("")

@@ -331,6 +331,11 @@ Public Class DmLoaderTests
         Dim line = Model(drawing, "Line").Single()
         Assert.Equal({"10,20,0", "30,40,5"}, line.Elements().Select(AddressOf P))
         Assert.Equal("1", CStr(line.Attribute("color")))
+        ' A cancelled point (an empty line) ends dmlin2 and DmSym quietly, with nothing drawn.
+        Dim run = HostRun.Run(HostRun.Data("drawing.xml"), Plugin, {"dmlin2", "10,20", "", "dmlin2", "", "DmSym", "", "SAVE"})
+        Assert.DoesNotContain("例外", run.Output)
+        Assert.Empty(Model(Me.Drawing(run), "Line"))
+        Assert.Empty(Model(Me.Drawing(run), "BlockReference"))
     End Sub
 
     <Fact>
@@ -338,6 +343,14 @@ Public Class DmLoaderTests
         Dim drawing = Me.Drawing(HostRun.Run(HostRun.Data("drawing.xml"), Plugin, {"DmSym", "5,6", "SAVE"}, Message()))
         Dim symbol = Model(drawing, "BlockReference").Single()
         Assert.Equal({"352100", "dm建物記号", "5,6,0"}, {CStr(symbol.Attribute("name")), Layer(symbol), P(symbol.Element("Position"))})
+        ' A drawing without the layer gets it.
+        Dim source = XDocument.Load(HostRun.Data("drawing.xml"))
+        source.Root.Elements("LayerTableRecord").Single(Function(e) CStr(e.Attribute("name")) = "dm建物記号").Remove()
+        Dim noLayer = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        source.Save(noLayer)
+        drawing = Me.Drawing(HostRun.Run(noLayer, Plugin, {"DmSym", "5,6", "SAVE"}, Message()))
+        Assert.Equal("dm建物記号", Layer(Model(drawing, "BlockReference").Single()))
+        Assert.Contains("dm建物記号", Names(drawing, "LayerTableRecord"))
     End Sub
 
     <Fact>
