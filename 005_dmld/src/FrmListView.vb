@@ -35,9 +35,8 @@ Public Class frmListView
         cPos.X = 0
         Try
             cPos.X = ListView1.Left
-            ' Assumes 14-pixel rows, skips two rows and adds 8. With Top 85 and Index 3: 85 + 5 *
-            ' 14 + 8 = 163. Index counts from the first item, not the top visible row.
-            cPos.Y = ListView1.Top + (lvItem.Index + 2) * 14 + 8
+            ' The row's bounds are in the list's client area, below its header and scrolled with it.
+            cPos.Y = ListView1.Top + lvItem.Bounds.Top
             cmbLayList.Location = cPos
             cmbLayList.Visible = True
         Catch e1 As Autodesk.AutoCAD.Runtime.Exception
@@ -45,12 +44,11 @@ Public Class frmListView
         End Try
     End Sub
 
-    Private Sub frmListView_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmListView_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim lvws As Windows.Forms.ListView.ListViewItemCollection
             lvws = ListView1.Items
-            ' Activated fires every time the form regains focus. Clearing first keeps rows from
-            ' being added twice.
+            ' Load fires once, so rows edited in the list are kept when the form regains focus.
             lvws.Clear()
             Dim kind As CdmInfo.StElmCodeName
             Dim stm As ListViewItem
@@ -75,7 +73,7 @@ Public Class frmListView
         End Try
         Try
             initLayerListCombo(cmbLayList)
-            cmbLayList.Text = ListView1.TopItem.SubItems.Item(1).Text
+            If ListView1.TopItem IsNot Nothing Then cmbLayList.Text = ListView1.TopItem.SubItems.Item(2).Text
             cmbLayList.MaxDropDownItems = 30
             cmbLayList.Visible = False
         Catch e2 As Autodesk.AutoCAD.Runtime.Exception

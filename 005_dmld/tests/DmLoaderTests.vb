@@ -229,18 +229,31 @@ Public Class DmLoaderTests
     <Fact>
     Public Sub LayerListModeDrawsOnTheListedLayers()
         Dim offered As String() = Nothing
+        Dim row As System.Drawing.Rectangle, comboAt As Integer
         Dim drawing = Load(Sample, Nothing, Menu(1, 1),
                            New DialogStep("frmListView", Sub(f)
-                                                             ' Xvfb has no window manager to activate the dialog, which fills its list on Activated.
-                                                             GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                             ' Xvfb has no window manager: the dialog's Activated (the user coming back to it) is raised by hand.
+                                                             Dim activate = Sub() GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                             activate()
                                                              Dim combo = HostRun.Find(Of ComboBox)(f, "cmbLayList")
                                                              offered = combo.Items.Cast(Of String)().ToArray()
                                                              HostRun.Find(Of RadioButton)(f, "rgpLayerList").Checked = True
-                                                             HostRun.Find(Of ListView)(f, "ListView1").Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "道路").Selected = True
+                                                             ' A double-click on a row of the list scrolled to its end puts the layer choice over that row.
+                                                             Dim list = HostRun.Find(Of ListView)(f, "ListView1")
+                                                             Dim last = list.Items(list.Items.Count - 1)
+                                                             list.Height = 80
+                                                             last.EnsureVisible()
+                                                             last.Selected = True
+                                                             GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {EventArgs.Empty})
+                                                             row = last.Bounds
+                                                             comboAt = combo.Top - list.Top
+                                                             list.Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "道路").Selected = True
                                                              combo.SelectedItem = "dm建物記号"
+                                                             activate()
                                                              f.Close()
                                                          End Sub))
         Assert.Equal({"0", "21", "dm建物記号"}, offered)
+        Assert.InRange(comboAt, row.Top, row.Bottom - 1)
         ' The road goes on the listed layer though the drawing has layer 21; the contour keeps its own.
         Assert.Equal({"0", "dm建物記号"}, Model(drawing, "Polyline").Select(AddressOf Layer))
         Assert.Equal("dm等高線", Layer(Model(drawing, "Polyline3d")(0)))
