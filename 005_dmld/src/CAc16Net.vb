@@ -34,7 +34,7 @@ Public Class CAc16Net
             acLyrTbl = tm.GetObject(db.LayerTableId, OpenMode.ForWrite, False)
 
             acLyrTblRec = New LayerTableRecord()
-            newColor = New Acad.Colors.Color()
+            newColor = Acad.Colors.Color.FromColorIndex(Acad.Colors.ColorMethod.ByAci, inColor)
             With newColor
             End With
             With acLyrTblRec

@@ -393,6 +393,8 @@ Public Class DmLoaderTests
                                     Message(), Click("frmMenu", "btn閉じる")))
         Assert.Equal({"DM読み込み|新画層が存在します", "DM読み込み|レイヤー:'新画層'は既に存在しています.", "DM読み込み|無い画層は存在しません"}, Messages)
         Assert.Single(Names(drawing, "LayerTableRecord").Where(Function(n) n = "新画層"))
+        ' The dialog makes its layer red (Color Index 1).
+        Assert.Equal("1", CStr(drawing.Elements("LayerTableRecord").Single(Function(e) CStr(e.Attribute("name")) = "新画層").Element("Color").Attribute("index")))
     End Sub
 
     <Fact>
