@@ -86,6 +86,7 @@ Public Class CAc16Net
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 rst = LayerName & "は存在しません"
             End Try
+            acLyrTblRec.Dispose()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CAc16Net:ExistLayer")
         Finally

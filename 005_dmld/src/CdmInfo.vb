@@ -470,7 +470,7 @@ Public Class CdmInfo
         End Try
 
         ' count number by each element
-        Me.ElmCode(figCodeName(CInt(el.LayCode))).Increment()
+        Me.ElmCode(figCodeName(TryStrToInt(el.LayCode))).Increment()
 
     End Sub
 

@@ -125,16 +125,20 @@ Public Class dmloader
 
         '現在行を取得します 
         rdDefPoints = New Point2dCollection
-        Do
-            lineBuf = mySr.ReadLine()
-            If lineBuf IsNot Nothing Then
-                recordBuf = Split(lineBuf, ",")
-                ' Each line needs at least two comma-separated fields that convert to Double. A
-                ' shorter or non-numeric line throws, and nothing here catches it.
-                rdDefPoints.Add(New Point2d(recordBuf(0), recordBuf(1)))
-            End If
-        Loop Until lineBuf Is Nothing
-        mySr.Close()
+        Try
+            Do
+                lineBuf = mySr.ReadLine()
+                If lineBuf IsNot Nothing Then
+                    recordBuf = Split(lineBuf, ",")
+                    ' Each line needs at least two comma-separated fields that convert to Double. A
+                    ' shorter or non-numeric line throws, and nothing here catches it; the file is
+                    ' closed all the same.
+                    rdDefPoints.Add(New Point2d(recordBuf(0), recordBuf(1)))
+                End If
+            Loop Until lineBuf Is Nothing
+        Finally
+            mySr.Close()
+        End Try
     End Sub
     <CommandMethod("dmlin2")> _
     Public Sub dmComline()
@@ -433,8 +437,9 @@ Public Class dmloader
     End Sub
     <CommandMethod("DmDev")> _
     Public Sub dmDevMenu()
-        Dim frmMnu As New frmMenu
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frmMnu)
+        Using frmMnu As New frmMenu
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frmMnu)
+        End Using
     End Sub
     ''' <summary>
     ''' Vertices are numbered from 0 in collection order. Any error, including from the layer name,

@@ -194,8 +194,10 @@ Partial Public Class frmDmTree
             ' Group check boxes play no part here. Every E1/E2/E5/E6/E7 element of each checked
             ' file is drawn.
             For Each nod As TreeNode In TrView.Nodes(0).Nodes
-                ' A new CdmInfo is made for every node, checked or not. oDmInfo ends up holding
-                ' the last node's instance, which the layer option and FormClosing use.
+                ' A new CdmInfo is made for every node, checked or not, and the one before is
+                ' disposed. oDmInfo ends up holding the last node's instance, which the layer option
+                ' and FormClosing use.
+                If oDmInfo IsNot Nothing Then oDmInfo.Dispose()
                 oDmInfo = New CdmInfo
                 With nod : If .Checked Then
                         oDmInfo.ReadReal = True
@@ -247,6 +249,7 @@ Partial Public Class frmDmTree
         End Try
         ' This message is also shown after an error has been reported.
         MsgBox("読み込み終了", MsgBoxStyle.Information, "DM読み込み")
+        f.Close()
     End Sub
 
     Private Sub FilesTreeView(ByVal folderPath As String, ByVal inExt As String)
@@ -258,9 +261,8 @@ Partial Public Class frmDmTree
             Dim child As TreeNode
             TrView.Nodes.Add(nNode)
             For Each nfile As String In files
-                ' Mid cuts off the folder prefix plus "\": for folder "C:\dm", Len("C:\dm\") is 6,
-                ' so "C:\dm\a.dm" becomes "a.dm".
-                child = New TreeNode(Mid(nfile, Len(folderPath & "\") + 1))
+                ' The file's name alone: "C:\dm\a.dm" (or "C:\a.dm" in a drive's root) becomes "a.dm".
+                child = New TreeNode(System.IO.Path.GetFileName(nfile))
                 nNode.Nodes.Add(child)
             Next
             nNode.Expand()
