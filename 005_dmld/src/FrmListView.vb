@@ -119,8 +119,8 @@ Public Class frmListView
         cmbBox = CType(sender, System.Windows.Forms.ComboBox)
         Try
             ' Writes the chosen layer into column 2 of the selected row, which Closing reads back
-            ' as LayerName.
-            ListView1.SelectedItems.Item(0).SubItems.Item(2).Text = cmbBox.Text
+            ' as LayerName. Load's text can choose a layer while no row is selected.
+            If ListView1.SelectedItems.Count > 0 Then ListView1.SelectedItems.Item(0).SubItems.Item(2).Text = cmbBox.Text
             cmbLayList.Visible = False
         Catch e1 As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(e1.Message, MsgBoxStyle.Critical, "cmbLayList_SelectedIndexChanged")
