@@ -34,7 +34,7 @@ Public Class CAc16Net
             acLyrTbl = tm.GetObject(db.LayerTableId, OpenMode.ForWrite, False)
 
             acLyrTblRec = New LayerTableRecord()
-            newColor = New Acad.Colors.Color()
+            newColor = Acad.Colors.Color.FromColorIndex(Acad.Colors.ColorMethod.ByAci, inColor)
             With newColor
             End With
             With acLyrTblRec
@@ -86,6 +86,7 @@ Public Class CAc16Net
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 rst = LayerName & "は存在しません"
             End Try
+            acLyrTblRec.Dispose()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CAc16Net:ExistLayer")
         Finally

@@ -229,18 +229,31 @@ Public Class DmLoaderTests
     <Fact>
     Public Sub LayerListModeDrawsOnTheListedLayers()
         Dim offered As String() = Nothing
+        Dim row As System.Drawing.Rectangle, comboAt As Integer
         Dim drawing = Load(Sample, Nothing, Menu(1, 1),
                            New DialogStep("frmListView", Sub(f)
-                                                             ' Xvfb has no window manager to activate the dialog, which fills its list on Activated.
-                                                             GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                             ' Xvfb has no window manager: the dialog's Activated (the user coming back to it) is raised by hand.
+                                                             Dim activate = Sub() GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                             activate()
                                                              Dim combo = HostRun.Find(Of ComboBox)(f, "cmbLayList")
                                                              offered = combo.Items.Cast(Of String)().ToArray()
                                                              HostRun.Find(Of RadioButton)(f, "rgpLayerList").Checked = True
-                                                             HostRun.Find(Of ListView)(f, "ListView1").Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "道路").Selected = True
+                                                             ' A double-click on a row of the list scrolled to its end puts the layer choice over that row.
+                                                             Dim list = HostRun.Find(Of ListView)(f, "ListView1")
+                                                             Dim last = list.Items(list.Items.Count - 1)
+                                                             list.Height = 80
+                                                             last.EnsureVisible()
+                                                             last.Selected = True
+                                                             GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {EventArgs.Empty})
+                                                             row = last.Bounds
+                                                             comboAt = combo.Top - list.Top
+                                                             list.Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "道路").Selected = True
                                                              combo.SelectedItem = "dm建物記号"
+                                                             activate()
                                                              f.Close()
                                                          End Sub))
         Assert.Equal({"0", "21", "dm建物記号"}, offered)
+        Assert.InRange(comboAt, row.Top, row.Bottom - 1)
         ' The road goes on the listed layer though the drawing has layer 21; the contour keeps its own.
         Assert.Equal({"0", "dm建物記号"}, Model(drawing, "Polyline").Select(AddressOf Layer))
         Assert.Equal("dm等高線", Layer(Model(drawing, "Polyline3d")(0)))
@@ -331,6 +344,11 @@ Public Class DmLoaderTests
         Dim line = Model(drawing, "Line").Single()
         Assert.Equal({"10,20,0", "30,40,5"}, line.Elements().Select(AddressOf P))
         Assert.Equal("1", CStr(line.Attribute("color")))
+        ' A cancelled point (an empty line) ends dmlin2 and DmSym quietly, with nothing drawn.
+        Dim run = HostRun.Run(HostRun.Data("drawing.xml"), Plugin, {"dmlin2", "10,20", "", "dmlin2", "", "DmSym", "", "SAVE"})
+        Assert.DoesNotContain("例外", run.Output)
+        Assert.Empty(Model(Me.Drawing(run), "Line"))
+        Assert.Empty(Model(Me.Drawing(run), "BlockReference"))
     End Sub
 
     <Fact>
@@ -338,6 +356,14 @@ Public Class DmLoaderTests
         Dim drawing = Me.Drawing(HostRun.Run(HostRun.Data("drawing.xml"), Plugin, {"DmSym", "5,6", "SAVE"}, Message()))
         Dim symbol = Model(drawing, "BlockReference").Single()
         Assert.Equal({"352100", "dm建物記号", "5,6,0"}, {CStr(symbol.Attribute("name")), Layer(symbol), P(symbol.Element("Position"))})
+        ' A drawing without the layer gets it.
+        Dim source = XDocument.Load(HostRun.Data("drawing.xml"))
+        source.Root.Elements("LayerTableRecord").Single(Function(e) CStr(e.Attribute("name")) = "dm建物記号").Remove()
+        Dim noLayer = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        source.Save(noLayer)
+        drawing = Me.Drawing(HostRun.Run(noLayer, Plugin, {"DmSym", "5,6", "SAVE"}, Message()))
+        Assert.Equal("dm建物記号", Layer(Model(drawing, "BlockReference").Single()))
+        Assert.Contains("dm建物記号", Names(drawing, "LayerTableRecord"))
     End Sub
 
     <Fact>
@@ -367,6 +393,8 @@ Public Class DmLoaderTests
                                     Message(), Click("frmMenu", "btn閉じる")))
         Assert.Equal({"DM読み込み|新画層が存在します", "DM読み込み|レイヤー:'新画層'は既に存在しています.", "DM読み込み|無い画層は存在しません"}, Messages)
         Assert.Single(Names(drawing, "LayerTableRecord").Where(Function(n) n = "新画層"))
+        ' The dialog makes its layer red (Color Index 1).
+        Assert.Equal("1", CStr(drawing.Elements("LayerTableRecord").Single(Function(e) CStr(e.Attribute("name")) = "新画層").Element("Color").Attribute("index")))
     End Sub
 
     <Fact>
