@@ -106,11 +106,16 @@ Public Class GBoringConvTests
 
     ''' <summary>A copy of the example's INDEX_D.XML in a folder of the run, with one text replaced.</summary>
     Private Function IndexWith(folder As String, text As String, replacement As String) As String
-        Dim dir = Path.Combine(Work, folder)
-        Directory.CreateDirectory(dir)
-        File.WriteAllText(Path.Combine(dir, "INDEX_D.XML"), File.ReadAllText(HostRun.Data("delivery/INDEX_D.XML")).Replace(text, replacement))
-        Return HostPath(dir) & "\"
+        DeliveryFileWith(folder, "INDEX_D.XML", text, replacement)
+        Return HostPath(Path.Combine(Work, folder)) & "\"
     End Function
+
+    ''' <summary>A copy of one file of the example delivery (its path in the delivery) in a folder of the run, with one text replaced.</summary>
+    Private Sub DeliveryFileWith(folder As String, name As String, text As String, replacement As String)
+        Dim copy = Path.Combine(Work, folder, name)
+        Directory.CreateDirectory(Path.GetDirectoryName(copy))
+        File.WriteAllText(copy, File.ReadAllText(HostRun.Data("delivery/" & name)).Replace(text, replacement))
+    End Sub
 
     ''' <summary>Opens the wizard (ベースマップ設定) on a folder and acts in it.</summary>
     Private Function Wizard(folder As String, ParamArray steps() As DialogStep) As DialogStep()
@@ -209,18 +214,11 @@ Public Class GBoringConvTests
         Assert.Empty(Features("電子納品情報_FDO_1"))
     End Sub
 
-    ''' <summary>Then BORING\BORING.XML in that folder, a copy of the example's with one text replaced.</summary>
-    Private Sub BoringWith(folder As String, text As String, replacement As String)
-        Dim dir = Path.Combine(Work, folder, "BORING")
-        Directory.CreateDirectory(dir)
-        File.WriteAllText(Path.Combine(dir, "BORING.XML"), File.ReadAllText(HostRun.Data("delivery/BORING/BORING.XML")).Replace(text, replacement))
-    End Sub
-
     <Fact>
     Public Sub UpdateTakesEachFoldersOwnIndexAndEmptyElements()
         ' Folder a: no contractor and no log file for B-1; folder b: another delivery with no BORING.XML.
         Dim a = IndexWith("a", "<受注者名>見本地質株式会社</受注者名>", "<受注者名/>")
-        BoringWith("a", "<電子柱状図ファイル名>BRL0001.PDF</電子柱状図ファイル名>", "<電子柱状図ファイル名/>")
+        DeliveryFileWith("a", "BORING/BORING.XML", "<電子柱状図ファイル名>BRL0001.PDF</電子柱状図ファイル名>", "<電子柱状図ファイル名/>")
         Dim b = IndexWith("b", "見本", "別")
         HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
                     CreateAndAdd(a, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Add")),
@@ -240,7 +238,7 @@ Public Class GBoringConvTests
         Dim messages As New List(Of String)
         ' The example's INDEX_D.XML with a BORING.XML cut short after B-2.
         Dim cut = IndexWith("cut", "<", "<")
-        BoringWith("cut", "</地質情報管理ファイル>", "")
+        DeliveryFileWith("cut", "BORING/BORING.XML", "</地質情報管理ファイル>", "")
         Dim run = HostRun.Run(Nothing, Plugin, {"ADESETCRDSYS", "JGD2K-09-7P", "GBoringConv"},
                               CreateAndAdd(cut, New DialogStep("Dialog1", Sub(f) Click(f, "Button_Update")), Message(messages)))
         Assert.StartsWith("SDFファイルを更新できませんでした。", messages.Single())
