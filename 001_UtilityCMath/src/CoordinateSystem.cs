@@ -13,28 +13,28 @@ using Utility.CMath;
 internal static class NativeMethods
 {
     [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int mbtowc(char* p0, sbyte* p1, uint p2);
+    public static extern unsafe int mbtowc(char* wc, sbyte* mb, uint count);
 
     [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe void* malloc(uint p0);
+    public static extern unsafe void* malloc(uint size);
 
     [DllImport("msvcr70.dll", CallingConvention = CallingConvention.Cdecl, SetLastError = true), MethodImpl(MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
-    public static extern int iswascii(ushort p0);
+    public static extern int iswascii(ushort c);
 
     [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int ade_projptforward(double* p0, double* p1);
+    public static extern unsafe int ade_projptforward(double* pin, double* pout);
 
     [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int ade_projsetwscode(char* p0);
+    public static extern unsafe int ade_projsetwscode(char* code);
 
     [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
     public static extern unsafe char* ade_projgetwscode();
 
     [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int ade_projsetdest(char* p0);
+    public static extern unsafe int ade_projsetdest(char* code);
 
     [DllImport("CoordTrans.dll"), MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig), SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int ade_projsetsrc(char* p0);
+    public static extern unsafe int ade_projsetsrc(char* code);
 }
 
 namespace Utility.CMath
@@ -89,22 +89,22 @@ namespace Utility.CMath
             {
                 // Adds minutes and seconds to the degrees without regard to sign, so the result
                 // matches the parts only when all three share a sign; 10°30'0" gives 10.5.
-                return (double)_iMinute / 60.0 + (double)_iDegree + _dSecond / 3600.0;
+                return _iMinute / 60.0 + _iDegree + _dSecond / 3600.0;
             }
             set
             {
                 // The 1E-08 nudge, away from zero, stops a value like 29.999999999 (or -29.999999999)
                 // from truncating to 29 (-29) when it is meant to be 30 (-30). The cast truncates
                 // toward zero, so negative inputs keep their sign on the degrees.
-                int num = (int)(value + Math.Sign(value) * 1E-08);
-                _iDegree = num;
-                double num2 = value - (double)num;
+                int degree = (int)(value + Math.Sign(value) * 1E-08);
+                _iDegree = degree;
+                double fraction = value - degree;
                 // Same nudge for minutes; 10.5 gives fraction 0.5, 30 minutes and 0 seconds.
-                int num3 = (int)(num2 * 60.0 + Math.Sign(num2) * 1E-08);
-                _iMinute = num3;
+                int minute = (int)(fraction * 60.0 + Math.Sign(fraction) * 1E-08);
+                _iMinute = minute;
                 // Seconds come from what is left after whole minutes, so they can be slightly
                 // negative when the nudge rounded the minutes up.
-                _dSecond = (num2 - (double)num3 / 60.0) * 3600.0;
+                _dSecond = (fraction - minute / 60.0) * 3600.0;
             }
         }
 
@@ -296,11 +296,8 @@ namespace CoordinateSystem.AutoCAD
         {
             get
             {
-                string result = default(string);
-                char* chr = NativeMethods.ade_projgetwscode();
-                result = _decode((char*)chr);
-                _ws = result;
-                return result;
+                _ws = _decode(NativeMethods.ade_projgetwscode());
+                return _ws;
             }
             set
             {
@@ -329,63 +326,40 @@ namespace CoordinateSystem.AutoCAD
             }
             // ASCII path: every UTF-16 unit keeps only its low byte, so the result is right only
             // when all chars are ASCII.
-            if (NativeMethods.iswascii((ushort)(*(short*)chr)) != 0)
+            if (NativeMethods.iswascii(*chr) != 0)
             {
-                char* ptr = chr;
-                if (*(short*)ptr != 0)
+                char* end = chr;
+                while (*end != 0)
                 {
-                    do
-                    {
-                        ptr = (char*)(2 + (nint)ptr);
-                    }
-                    while (*(short*)ptr != 0);
+                    end++;
                 }
-                // The pointer difference is in bytes; shifting right by one gives the count of
-                // two-byte chars before the terminator.
-                int num = (int)((nint)ptr - (nint)chr) >> 1;
-                byte[] array = new byte[num];
-                int num2 = 0;
-                if (0 < num)
+                int length = (int)(end - chr);
+                byte[] bytes = new byte[length];
+                for (int i = 0; i < length; i++)
                 {
-                    do
-                    {
-                        array[num2] = (byte)(*(ushort*)(2 * num2 + (nint)chr));
-                        num2++;
-                    }
-                    while (num2 < num);
+                    bytes[i] = (byte)chr[i];
                 }
-                return _asciiEncoder.GetString(array);
+                return _asciiEncoder.GetString(bytes);
             }
             // Other path: the engine's chars are already two-byte (UTF-16) chars, so every byte of
             // them up to the zero char goes to the UTF-16 decoder.
-            char* ptr2 = chr;
-            char* ptr3 = ptr2;
-            if (*(short*)ptr3 != 0)
+            char* terminator = chr;
+            while (*terminator != 0)
             {
-                do
-                {
-                    ptr3 = (char*)(2 + (nint)ptr3);
-                }
-                while (*(short*)ptr3 != 0);
+                terminator++;
             }
-            // The pointer difference is the count of bytes before the terminator.
-            int num3 = (int)((nint)ptr3 - (nint)ptr2);
-            byte[] array2 = new byte[num3];
-            int num4 = 0;
-            if (0 < num3)
+            // The pointer difference, taken on bytes, is the count of bytes before the terminator.
+            int count = (int)((byte*)terminator - (byte*)chr);
+            byte[] utf16 = new byte[count];
+            for (int i = 0; i < count; i++)
             {
-                do
-                {
-                    array2[num4] = *(byte*)(num4 + (nint)ptr2);
-                    num4++;
-                }
-                while (num4 < num3);
+                utf16[i] = ((byte*)chr)[i];
             }
             if (_unicodeEncoder == null)
             {
                 _unicodeEncoder = new UnicodeEncoding();
             }
-            return _unicodeEncoder.GetString(array2);
+            return _unicodeEncoder.GetString(utf16);
         }
     }
 }
