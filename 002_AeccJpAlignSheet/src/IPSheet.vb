@@ -83,20 +83,20 @@ Public Class IPSheet
     Private Sub Initialize(ByRef oFile As StreamWriter, ByRef sAlignmentName As String, ByRef oAeccDoc As CivilDocument)
         Dim Dlg As New Window
 
-        Dim oAlignemtsList As New ArrayList
-        Call GetAlignments(oAeccDoc, oAlignemtsList)
+        Dim oAlignmentsList As New ArrayList
+        Call GetAlignments(oAeccDoc, oAlignmentsList)
 
         Dlg.Text = "ＩＰ法入力データリスト"
 
         Dlg.AlignComboBox.Items.Clear()
         Dim sAlignment As String
-        For Each sAlignment In oAlignemtsList
+        For Each sAlignment In oAlignmentsList
             Dlg.AlignComboBox.Items.Add(sAlignment)
         Next
 
         ' Selects the first name so that individual mode does not start with an empty choice while
         ' centrelines exist.
-        If oAlignemtsList.Count > 0 Then Dlg.AlignComboBox.SelectedIndex = 0
+        If oAlignmentsList.Count > 0 Then Dlg.AlignComboBox.SelectedIndex = 0
 
         If Application.ShowModalDialog(Dlg) <> DialogResult.OK Then
             oFile = Nothing
@@ -171,7 +171,7 @@ L0:
 
             Dim lIdx As Integer
             Dim lPt As Integer
-            Dim eEnum As AlignmentEntityCollection
+            Dim oAeccEntities As AlignmentEntityCollection
             Dim oAeccEntity As AlignmentEntity
             Dim sDirection As String
             Dim d_len As Double
@@ -186,10 +186,10 @@ L0:
 
 
             '//// 接続線形あるかどうか
-            eEnum = oAeccAlignment.Entities
+            oAeccEntities = oAeccAlignment.Entities
             ' Zero means there is no first entity. The returned message makes WriteData stop at
             ' this alignment.
-            lIdx = GetFirstEntityID(eEnum)
+            lIdx = GetFirstEntityID(oAeccEntities)
             If lIdx <= 0 Then
                 WriteAlignmentData = "開始エンティティが存在しません！"
                 GoTo L0
@@ -201,13 +201,13 @@ L0:
             ' direction. An id of zero ends the walk.
             Do While lIdx > 0
 
-                oAeccEntity = eEnum.EntityAtId(lIdx)
+                oAeccEntity = oAeccEntities.EntityAtId(lIdx)
 
                 Try
                     ' The next id is read before this entity is written, so the check below can
                     ' tell whether this is the last entity. A missing successor throws, and the id
                     ' becomes zero.
-                    lIdx = CType(oAeccEntity.EntityAfter, Integer)
+                    lIdx = oAeccEntity.EntityAfter
                 Catch
                     lIdx = 0
                 End Try
@@ -342,11 +342,11 @@ L0:
             Return ""
         End If
 
-        Dim lShendo As Long = Int(dStation / dInterval)
+        Dim lKP As Long = Int(dStation / dInterval)
         dOutStation = dStation - Int(dStation / dInterval) * dInterval
         dOutStation = Math.Round(dOutStation, 2)
 
-        Return lShendo & "+" & dOutStation
+        Return lKP & "+" & dOutStation
 
     End Function
 #End Region
