@@ -44,7 +44,7 @@ Public Class frmListView
         End Try
     End Sub
 
-    Private Sub frmListView_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmListView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim lvws As Windows.Forms.ListView.ListViewItemCollection
             lvws = ListView1.Items

@@ -354,7 +354,7 @@ Partial Public Class frmDmTree
     End Sub
 
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuFileSingle.Click
+    Private Sub MnuFileSingle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuFileSingle.Click
         SelectDmfile()
     End Sub
 
@@ -367,10 +367,10 @@ Partial Public Class frmDmTree
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)
     End Sub
 
-    Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuOpt.Click
+    Private Sub MnuOpt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuOpt.Click
     End Sub
 
-    Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuOptLay.Click
+    Private Sub MnuOptLay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuOptLay.Click
         Dim f As New frmListView
         If oDmInfo Is Nothing Then
             MsgBox("ファイルがロードされていません", MsgBoxStyle.Information, "DM読み込み")
@@ -383,12 +383,12 @@ Partial Public Class frmDmTree
     Private Sub frmDmTree_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
     End Sub
 
-    Private Sub MenuItem3_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
+    Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
         Dim f As New frmAboutDmLoader
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)
     End Sub
 
-    Private Sub MenuItem4_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
         Dim f As New frmOption
         f.SetData(fDmOpt)
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)

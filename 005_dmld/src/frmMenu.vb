@@ -6,7 +6,7 @@ Public Class frmMenu
     End Sub
 
     '閉じるボタンがクリックされました…
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn閉じる.Click
+    Private Sub btn閉じる_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn閉じる.Click
         '「閉じる」
         Me.Hide()
     End Sub
