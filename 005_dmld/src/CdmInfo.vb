@@ -540,7 +540,6 @@ Public Class CdmInfo
 
         ' For example, "未定義" resolves to code 99, giving layer "99" if present, else "dm未定義".
         el = ElmCode.Item(Me.figCodeName(inCode))
-        Dim rec As StElmCodeName = el
 
         '''
         If Me.LayerMode = 0 Then
@@ -549,18 +548,18 @@ Public Class CdmInfo
                 Dim lt As LayerTable = _
                   ta.GetObject(db.LayerTableId, OpenMode.ForRead, False)
                 Dim lname As String
-                lname = rec.Code.ToString
+                lname = el.Code.ToString
                 If lt.Has(lname) Then
                     Return lname
                 Else
-                    Return rec.LayerName
+                    Return el.LayerName
                 End If
 
             Finally
                 ta.Dispose()
             End Try
         Else
-            Return rec.LayerName
+            Return el.LayerName
         End If
 
     End Function
