@@ -16,9 +16,9 @@ Public Class mainclass
 
         Dim ocadapp As Autodesk.AutoCAD.Interop.AcadApplication = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
 
-        For Each bdr In ocadapp.ListArx
+        For Each sArx In ocadapp.ListArx
 
-            If LCase(bdr) = LCase(chckName) Then
+            If LCase(sArx) = LCase(chckName) Then
                 existArx = True
                 Exit Function
             End If
@@ -71,12 +71,12 @@ Public Class mainclass
         Dim pop As Autodesk.AutoCAD.Interop.AcadPopupMenuItem
         ' Captions are matched literally, including the accelerator marker. If the top menu is
         ' missing, the sub returns without change.
-        Dim obj As Autodesk.AutoCAD.Interop.AcadPopupMenu = ocadapp.MenuBar.Item("Jツール(&J)")
+        Dim oMenu As Autodesk.AutoCAD.Interop.AcadPopupMenu = ocadapp.MenuBar.Item("Jツール(&J)")
         If Err.Number Then Err.Clear() : Exit Sub
         On Error GoTo 0
 
         Dim main As Autodesk.AutoCAD.Interop.AcadPopupMenuItem = Nothing
-        For Each pop In obj
+        For Each pop In oMenu
             If pop.Caption = "横断図寸法(&C)" Then
                 main = pop : Exit For
             End If
