@@ -247,11 +247,11 @@ Public Sub AECCJPSTYLEOVERWRITE()
 
         If objSS.Count <= 0 Then Exit Sub
 
-        Dim oOffSet() As Double = Nothing
+        Dim oStations() As Double = Nothing
         Dim oCorr() As String = Nothing
 
         Dim oPoint As Object
-        Dim oObjIDa As Double
+        Dim dStation As Double
         Dim oSect As Autodesk.AECC.Interop.Land.AeccSectionView
         Dim oTexVal As Double
         Dim oTexScale As Double
@@ -259,17 +259,17 @@ Public Sub AECCJPSTYLEOVERWRITE()
         On Error Resume Next
 
         For Each oSect In objSS
-            ReDim Preserve oOffSet(0 To nTag)
+            ReDim Preserve oStations(0 To nTag)
             ReDim Preserve oCorr(0 To nTag)
 
-            oObjIDa = 0
-            oObjIDa = oSect.Parent.Station
+            dStation = 0
+            dStation = oSect.Parent.Station
 
             Dim bXDataType() As Short = Nothing
             Dim vXDataValue() As Object = Nothing
             oSect.GetXData("AeccJpSectionView", bXDataType, vXDataValue)
 
-            oOffSet(nTag) = oObjIDa
+            oStations(nTag) = dStation
             ' XData index 1 is read as the corridor handle that is later passed to HandleToObject.
             ' Index 0 holds the registered application name.
             oCorr(nTag) = vXDataValue(1)
@@ -286,7 +286,7 @@ Public Sub AECCJPSTYLEOVERWRITE()
 
         ' Sorts the rows by station and swaps the corridor handles in step, so each handle stays
         ' beside its station.
-        Call BubbleSort(oOffSet, oCorr)
+        Call BubbleSort(oStations, oCorr)
 
         Dim nIndex As Long
         Dim nIdx As Long
@@ -307,17 +307,17 @@ Public Sub AECCJPSTYLEOVERWRITE()
         oTexVal = aeccDoc.GetVariable("DIMTXT")
         oTexScale = aeccDoc.GetVariable("DIMSCALE")
 
-        If UBound(oOffSet) >= 0 Then
-            Dim oDimStyles As Autodesk.AutoCAD.Interop.Common.AcadDictionaries = acaddoca.Database.Dictionaries
-            Dim oTabStyles As Autodesk.AutoCAD.Interop.Common.AcadDictionary = oDimStyles.Item("acad_tablestyle")
-            Dim sDimVal As Object = aeccDoc.GetVariable("CTABLESTYLE")
-            Dim oTabStyle As Autodesk.AutoCAD.Interop.Common.AcadTableStyle = oTabStyles.Item(sDimVal)
+        If UBound(oStations) >= 0 Then
+            Dim oDictionaries As Autodesk.AutoCAD.Interop.Common.AcadDictionaries = acaddoca.Database.Dictionaries
+            Dim oTabStyles As Autodesk.AutoCAD.Interop.Common.AcadDictionary = oDictionaries.Item("acad_tablestyle")
+            Dim sTabStyleName As Object = aeccDoc.GetVariable("CTABLESTYLE")
+            Dim oTabStyle As Autodesk.AutoCAD.Interop.Common.AcadTableStyle = oTabStyles.Item(sTabStyleName)
 
             ' The rows are the title, the header, then one per section view: 4 views give UBound 3
             ' and 3 + 3 = 6 rows. Row height is 1.5 times, and column width 5 times, the style's
             ' title text height.
-            odTable = omst.AddTable(oPoint, UBound(oOffSet) + 3, 3, oTabStyle.GetTextHeight(Autodesk.AutoCAD.Interop.Common.AcRowType.acTitleRow) * 1.5, oTabStyle.GetTextHeight(Autodesk.AutoCAD.Interop.Common.AcRowType.acTitleRow) * 5)
-            odTable.StyleName = sDimVal
+            odTable = omst.AddTable(oPoint, UBound(oStations) + 3, 3, oTabStyle.GetTextHeight(Autodesk.AutoCAD.Interop.Common.AcRowType.acTitleRow) * 1.5, oTabStyle.GetTextHeight(Autodesk.AutoCAD.Interop.Common.AcRowType.acTitleRow) * 5)
+            odTable.StyleName = sTabStyleName
             odTable.SetText(0, 0, "法長一覧表")
             odTable.SetText(1, 0, "Sta")
 
@@ -330,14 +330,14 @@ Public Sub AECCJPSTYLEOVERWRITE()
         ' leaves its row with whatever was summed before the failure.
         On Error Resume Next
 
-        Dim ollmilea As Object
+        Dim ollStaOffElev As Object
 
-        For nIndex = 0 To UBound(oOffSet)
+        For nIndex = 0 To UBound(oStations)
             Dim oCorrI As Autodesk.AECC.Interop.Roadway.AeccCorridor = aeccDoc.HandleToObject(oCorr(nIndex))
             Dim ollsLine As Autodesk.AECC.Interop.Roadway.AeccBaseline = oCorrI.Baselines.Item(0)
 
             Dim odValA As Object = ollsLine.GetSortedStations()
-            Dim ldstnRfB As Double = oOffSet(nIndex)
+            Dim ldstnRfB As Double = oStations(nIndex)
             For nIdx = 0 To UBound(odValA)
                 Dim ldstnRf As Double = odValA(nIdx)
                 ' Snaps the section view's station to the baseline's own sorted station within
@@ -353,8 +353,8 @@ Public Sub AECCJPSTYLEOVERWRITE()
             Dim lAssmebly1 As Autodesk.AECC.Interop.Roadway.AeccAppliedSubassemblies = lAssmebly.AppliedSubassemblies
             ' These are declared inside the station loop with an initializer, so both totals
             ' restart at zero for every row.
-            Dim odCCont As Double = 0.0
-            Dim ldPt1 As Double = 0.0
+            Dim odLeftLen As Double = 0.0
+            Dim ldRightLen As Double = 0.0
 
             Dim lsCorridorCodeB As String
             Dim ldCF, ldCFb, ldLF, ldLFb As Double
@@ -378,10 +378,10 @@ Public Sub AECCJPSTYLEOVERWRITE()
                             olscorridorcode = "法面開始ポイント_切土" Then
 
                             lsCorridorCodeB = olscorridorcode
-                            ollmilea = oPnt.GetStationOffsetElevationToBaseline
+                            ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
                             ' Element 1 is the point's offset and element 2 its elevation relative
                             ' to the baseline. The station in element 0 is not needed.
-                            ldLFb = ollmilea(1) : ldCFb = ollmilea(2)
+                            ldLFb = ollStaOffElev(1) : ldCFb = ollStaOffElev(2)
 
                         ElseIf olscorridorcode = "Bench_In_Fill" Or _
                                 olscorridorcode = "Bench_In_Cut" Or _
@@ -389,8 +389,8 @@ Public Sub AECCJPSTYLEOVERWRITE()
                                 olscorridorcode = "小段_内側_切土" Or _
                                 olscorridorcode = "Bench_In" Or _
                                 olscorridorcode = "小段_内側" Then
-                            ollmilea = oPnt.GetStationOffsetElevationToBaseline
-                            ldLF = ollmilea(1) : ldCF = ollmilea(2)
+                            ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
+                            ldLF = ollStaOffElev(1) : ldCF = ollStaOffElev(2)
 
                             If lsCorridorCodeB = "Hinge_Fill" Or _
                             lsCorridorCodeB = "Hinge_Cut" Or _
@@ -402,9 +402,9 @@ Public Sub AECCJPSTYLEOVERWRITE()
                                 ' plane; for example, from (-3.0, 10.0) to (-5.0, 9.0) adds sqrt(4
                                 ' + 1) = 2.236 to the left.
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                                 'bench_1out
                             ElseIf lsCorridorCodeB = "Bench_Out_Fill" Or _
@@ -414,9 +414,9 @@ Public Sub AECCJPSTYLEOVERWRITE()
                             lsCorridorCodeB = "Bench_Out" Or _
                             lsCorridorCodeB = "小段_外側" Then
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                             End If
 
@@ -440,32 +440,32 @@ Public Sub AECCJPSTYLEOVERWRITE()
                                 lsCorridorCodeB = "Bench_In" Or _
                                 lsCorridorCodeB = "小段_内側" Then
                                 lsCorridorCodeB = olscorridorcode
-                                ollmilea = oPnt.GetStationOffsetElevationToBaseline
-                                ldLFb = ollmilea(1) : ldCFb = ollmilea(2)
+                                ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
+                                ldLFb = ollStaOffElev(1) : ldCFb = ollStaOffElev(2)
                             End If
                             lsCorridorCodeB = olscorridorcode
 
                         ElseIf olscorridorcode = "RW_In" Or _
                             olscorridorcode = "擁壁_内側" Then
-                            ollmilea = oPnt.GetStationOffsetElevationToBaseline
-                            ldLF = ollmilea(1) : ldCF = ollmilea(2)
+                            ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
+                            ldLF = ollStaOffElev(1) : ldCF = ollStaOffElev(2)
 
                             ' A retaining wall closes a run only after a fill hinge or fill
                             ' bench-out. A cut hinge or cut bench before a wall adds nothing.
                             If lsCorridorCodeB = "Hinge_Fill" Or _
                                 lsCorridorCodeB = "法面開始ポイント_盛土" Then
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                                 'bench_1in
                             ElseIf lsCorridorCodeB = "Bench_Out_Fill" Or _
                                    lsCorridorCodeB = "小段_外側_盛土" Then
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                             End If
                             lsCorridorCodeB = olscorridorcode
@@ -481,23 +481,23 @@ Public Sub AECCJPSTYLEOVERWRITE()
                                 lsCorridorCodeB = "小段_外側_切土" Or _
                                 lsCorridorCodeB = "Bench_Out" Or _
                                 lsCorridorCodeB = "小段_外側" Then
-                                ollmilea = oPnt.GetStationOffsetElevationToBaseline
-                                ldLF = ollmilea(1) : ldCF = ollmilea(2)
+                                ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
+                                ldLF = ollStaOffElev(1) : ldCF = ollStaOffElev(2)
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                             ElseIf lsCorridorCodeB = "Hinge_Fill" Or _
                             lsCorridorCodeB = "Hinge_Cut" Or _
                             lsCorridorCodeB = "法面開始ポイント_盛土" Or _
                             lsCorridorCodeB = "法面開始ポイント_切土" Then
-                                ollmilea = oPnt.GetStationOffsetElevationToBaseline
-                                ldLF = ollmilea(1) : ldCF = ollmilea(2)
+                                ollStaOffElev = oPnt.GetStationOffsetElevationToBaseline
+                                ldLF = ollStaOffElev(1) : ldCF = ollStaOffElev(2)
                                 If ldLFb < 0.0 Then
-                                    odCCont = odCCont + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    odLeftLen = odLeftLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 Else
-                                    ldPt1 = ldPt1 + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
+                                    ldRightLen = ldRightLen + Math.Sqrt((ldLF - ldLFb) * (ldLF - ldLFb) + (ldCF - ldCFb) * (ldCF - ldCFb))
                                 End If
                             End If
                             ' Storing the daylight code closes the run, so no later point in this
@@ -512,9 +512,9 @@ Public Sub AECCJPSTYLEOVERWRITE()
             Next
 
             ' Values are rounded to three decimals, and Math.Round rounds ties to even.
-            odTable.SetText(nIndex + 2, 0, CStr(Math.Round(oOffSet(nIndex), 3)))
-            odTable.SetText(nIndex + 2, 1, CStr(Math.Round(odCCont, 3)))
-            odTable.SetText(nIndex + 2, 2, CStr(Math.Round(ldPt1, 3)))
+            odTable.SetText(nIndex + 2, 0, CStr(Math.Round(oStations(nIndex), 3)))
+            odTable.SetText(nIndex + 2, 1, CStr(Math.Round(odLeftLen, 3)))
+            odTable.SetText(nIndex + 2, 2, CStr(Math.Round(ldRightLen, 3)))
 
         Next 'cal loop
 
