@@ -125,8 +125,8 @@ Public Class frmDimLayout
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim rwInType As String
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
         Dim orPt As Double
@@ -142,8 +142,8 @@ Public Class frmDimLayout
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -153,9 +153,9 @@ Public Class frmDimLayout
 
         ' The GetXData arrays hold the application name at 0. Slots 1 to 3 are the point,
         ' subassembly name and offset written by drwCodes.
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPt = xdataValue(3)
 
         On Error Resume Next
         centerdimpt = acadUtil.GetPoint(originPt, "寸法記入位置>") '引き出し線開始点
@@ -307,8 +307,8 @@ NoCalc:
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim pbDimflg As Boolean  '平行寸法
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
 
@@ -321,8 +321,8 @@ NoCalc:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -331,9 +331,9 @@ NoCalc:
         Loop
         ' These come from the inner text. orCode receives the subassembly name that drwCodes
         ' stored in slot 2.
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPt = xdataValue(3)
 
         ' Err is not cleared after the first loop. Only a new error from this GetEntity leaves the
         ' command.
@@ -344,8 +344,8 @@ NoCalc:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText1 = acadEntity
-                acadText1.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText1.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -356,9 +356,9 @@ NoCalc:
         On Error GoTo 0
 
         ' These come from the outer text. orSlope receives its subassembly name.
-        centerdimpt = entObj(1)
-        orSlope = entObj(2)
-        orOffset = entObj(3)
+        centerdimpt = xdataValue(1)
+        orSlope = xdataValue(2)
+        orOffset = xdataValue(3)
         'lineを作り角度を取得する
         acadLine = acadModel.AddLine(originPt, centerdimpt)
         DimAng = acadLine.Angle
@@ -509,8 +509,8 @@ NoMtext:
         Dim hAng As Double
         Dim LineAngle As Double
 
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
 
@@ -524,8 +524,8 @@ NoMtext:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -533,9 +533,9 @@ NoMtext:
             End If
         Loop
 
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPt = xdataValue(3)
         Do
             acadUtil.GetEntity(acadEntity, acadPoint, "外側のコード文字を選択>")
             If Err.Number <> 0 Then
@@ -543,8 +543,8 @@ NoMtext:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText1 = acadEntity
-                acadText1.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText1.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -552,9 +552,9 @@ NoMtext:
             End If
         Loop
 
-        centerdimpt = entObj(1)
-        orSlope = entObj(2)
-        orOffset = entObj(3)
+        centerdimpt = xdataValue(1)
+        orSlope = xdataValue(2)
+        orOffset = xdataValue(3)
         ' DimAng stays 0. It fills slot 11, where the other records keep a length.
         DimAng = 0
 
