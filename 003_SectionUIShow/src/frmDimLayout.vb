@@ -129,7 +129,7 @@ Public Class frmDimLayout
         Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
-        Dim orPt As Double
+        Dim orPtOffset As Double
 
         Err.Clear()
         On Error Resume Next
@@ -155,7 +155,7 @@ Public Class frmDimLayout
         ' subassembly name and offset written by drwCodes.
         originPt = xdataValue(1)
         orCode = xdataValue(2)
-        orPt = xdataValue(3)
+        orPtOffset = xdataValue(3)
 
         On Error Resume Next
         centerdimpt = acadUtil.GetPoint(originPt, "寸法記入位置>") '引き出し線開始点
@@ -241,7 +241,7 @@ Public Class frmDimLayout
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         ' Here 0 takes the place of the outer offset so the reals group keeps four entries.
         val(9) = 0#
@@ -303,7 +303,7 @@ NoCalc:
         Dim centerdimpt As Object  '開始点
         Dim dimpt As Object
         Dim DimLength As Double
-        Dim orPt As Double
+        Dim orPtOffset As Double
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim pbDimflg As Boolean  '平行寸法
@@ -333,7 +333,7 @@ NoCalc:
         ' stored in slot 2.
         originPt = xdataValue(1)
         orCode = xdataValue(2)
-        orPt = xdataValue(3)
+        orPtOffset = xdataValue(3)
 
         ' Err is not cleared after the first loop. Only a new error from this GetEntity leaves the
         ' command.
@@ -418,7 +418,7 @@ NoCalc:
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         val(9) = orOffset
         sector(10) = 1040
@@ -502,7 +502,7 @@ NoMtext:
         Dim centerdimpt As Object  '開始点
         Dim leaderpt As Object
         Dim slopestr As String
-        Dim orPt As Double
+        Dim orPtOffset As Double
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim ptA() As Double
@@ -535,7 +535,7 @@ NoMtext:
 
         originPt = xdataValue(1)
         orCode = xdataValue(2)
-        orPt = xdataValue(3)
+        orPtOffset = xdataValue(3)
         Do
             acadUtil.GetEntity(acadEntity, acadPoint, "外側のコード文字を選択>")
             If Err.Number <> 0 Then
@@ -643,7 +643,7 @@ NoMtext:
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         val(9) = orOffset
         sector(10) = 1040
