@@ -54,7 +54,7 @@ Public Class frmDimLayout
 
         Dim MTlen As Double
         Dim MTHgt As Double
-        Dim MTwt As Double
+        Dim MTGap As Double
         Dim DimScale As Double
         Dim minpt, maxpt As Object '座標値
         minpt = Nothing
@@ -65,24 +65,24 @@ Public Class frmDimLayout
         If DimScale = 0 Then DimScale = 1
         MTHgt = acad3Ddoc.GetVariable("DIMTXT") * DimScale    'リーダーの折れ曲がり高さを文字高さとする
         MTlen = acad3Ddoc.GetVariable("DIMASZ") * DimScale      '矢印長さ
-        MTwt = acad3Ddoc.GetVariable("DIMGAP") * DimScale
+        MTGap = acad3Ddoc.GetVariable("DIMGAP") * DimScale
 
         Dim ptA(2) As Double
-        Dim CurVec As Double
+        Dim MTWidth As Double
 
         ' The text width comes from the temporary MText's bounding box. It is used only for
         ' left-side placement.
-        CurVec = maxpt(0) - minpt(0)
+        MTWidth = maxpt(0) - minpt(0)
 
 
         ' Example: DIMTXT 2.5, DIMGAP 0.625 and DIMSCALE 100 raise Y by 250 + 62.5 = 312.5.
-        ptA(1) = inInsPt(1) + (MTHgt + MTwt)
+        ptA(1) = inInsPt(1) + (MTHgt + MTGap)
 
         ' A LorR of 0 matches neither branch and leaves ptA(0) at 0.
         If LorR < 0 Then
-            ptA(0) = inInsPt(0) - (MTlen + MTwt + CurVec)
+            ptA(0) = inInsPt(0) - (MTlen + MTGap + MTWidth)
         ElseIf LorR > 0 Then
-            ptA(0) = inInsPt(0) + (MTlen + MTwt)
+            ptA(0) = inInsPt(0) + (MTlen + MTGap)
         End If
 
 
