@@ -695,15 +695,15 @@ NoMtext:
         Dim sbAsb As Autodesk.AECC.Interop.Roadway.AeccSubassembly
         Dim baseRWLink As Autodesk.AECC.Interop.Roadway.AeccRoadwayLink
         Dim acadPoint As Object = Nothing
-        Dim rwPoint, linkRwcodes, preRwcodes As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
-        Dim rwOffset, rwTempOffset As Double '現在のポイントのオフセット
-        Dim rwTempElevation As Double
+        Dim startRwcodes, linkRwcodes, endRwcodes As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
+        Dim rwOffset, rwStartOffset As Double '現在のポイントのオフセット
+        Dim rwEndOffset As Double
         Dim rwEcol As Autodesk.AECC.Interop.Roadway.AeccRoadwayPoint
         Dim rwCode As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
         Dim breakFlg As Boolean
         Dim rwCodeStr As String
 
-        Dim ElevPt(2), OffsetPt(2) As Double
+        Dim StartPt(2), EndPt(2) As Double
         Dim ptAy() As Double
         Dim prevRWPtCode As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
 
@@ -739,35 +739,35 @@ NoMtext:
                 Next
                 If breakFlg = True Then
                     linkRwcodes = baseRWLink.RoadwayCodes
-                    ' Points 0 and 1 are taken as the link's two ends. rwTempElevation holds point
+                    ' Points 0 and 1 are taken as the link's two ends. rwEndOffset holds point
                     ' 1's offset.
-                    rwPoint = baseRWLink.Points.Item(0).RoadwayCodes
-                    rwTempOffset = baseRWLink.Points.Item(0).Offset
+                    startRwcodes = baseRWLink.Points.Item(0).RoadwayCodes
+                    rwStartOffset = baseRWLink.Points.Item(0).Offset
                     ' Offset and elevation are relative to the insertion point. Example: offset
                     ' 3.5 and elevation -0.07 at (100,50) give (103.5, 49.93).
-                    ElevPt(0) = rwTempOffset + insertPt(0)
-                    ElevPt(1) = (baseRWLink.Points.Item(0).Elevation) + insertPt(1)
-                    ElevPt(2) = 0
+                    StartPt(0) = rwStartOffset + insertPt(0)
+                    StartPt(1) = (baseRWLink.Points.Item(0).Elevation) + insertPt(1)
+                    StartPt(2) = 0
 
-                    preRwcodes = baseRWLink.Points.Item(1).RoadwayCodes
-                    rwTempElevation = baseRWLink.Points.Item(1).Offset
-                    OffsetPt(0) = rwTempElevation + insertPt(0)
-                    OffsetPt(1) = (baseRWLink.Points.Item(1).Elevation) + insertPt(1)
-                    OffsetPt(2) = 0
+                    endRwcodes = baseRWLink.Points.Item(1).RoadwayCodes
+                    rwEndOffset = baseRWLink.Points.Item(1).Offset
+                    EndPt(0) = rwEndOffset + insertPt(0)
+                    EndPt(1) = (baseRWLink.Points.Item(1).Elevation) + insertPt(1)
+                    EndPt(2) = 0
                     If prevRWPtCode Is Nothing Then
-                        drwCodes(acad3Ddoc, acadModel, ElevPt, rwPoint, rwTempOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
-                        drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        drwCodes(acad3Ddoc, acadModel, StartPt, startRwcodes, rwStartOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                     Else
                         ' When this link's start codes equal the previous link's end codes, only
                         ' the end point is drawn. This avoids stacking the same labels twice.
-                        If CompareRwCode(prevRWPtCode, rwPoint) = False Then
-                            drwCodes(acad3Ddoc, acadModel, ElevPt, rwPoint, rwTempOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
-                            drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        If CompareRwCode(prevRWPtCode, startRwcodes) = False Then
+                            drwCodes(acad3Ddoc, acadModel, StartPt, startRwcodes, rwStartOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                            drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                         Else
-                            drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                            drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                         End If
                     End If
-                    prevRWPtCode = preRwcodes
+                    prevRWPtCode = endRwcodes
                 End If
             Next
 
