@@ -860,7 +860,7 @@ Partial Public Class MainClass
         Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim AcApplication As AcadApplication = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
         Dim acaddoc As AcadDocument
-        Dim orgfirstpt As Double
+        Dim dimscale As Double
         Dim window As New MainWin
         Dim type As Long = 0
         acaddoc = AcApplication.ActiveDocument
@@ -877,7 +877,7 @@ Partial Public Class MainClass
         Dim updirectory As Boolean
         ' The current DIMSCALE is read once here and passed both to the station lookup and to
         ' every table draw call.
-        orgfirstpt = db.Dimscale
+        dimscale = db.Dimscale
         ' Cancelling any dialog exits before anything is drawn or saved.
         If Application.ShowModalDialog(window) <> Windows.Forms.DialogResult.OK Then
             ed.WriteMessage("*ｷｬﾝｾﾙ*")
@@ -887,7 +887,7 @@ Partial Public Class MainClass
         updirectory = False
         ' setcam comes back False when no station data was found, and the command stops before the
         ' option dialog.
-        Call getAlignmentSta(AcApplication, val, cinterval, interval, setcam, dispvalarray, gelev, jelev, getAlignmentName(window.filename), pp, orgfirstpt, updirectory)
+        Call getAlignmentSta(AcApplication, val, cinterval, interval, setcam, dispvalarray, gelev, jelev, getAlignmentName(window.filename), pp, dimscale, updirectory)
         If setcam = False Then
             MsgBox("平面線形又は横断抽出ラインの情報が見つかりません", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "横断図数量表作成")
             Exit Sub
@@ -1018,13 +1018,13 @@ Partial Public Class MainClass
             End If
             If type = 0 Then
                 Call processxml(1, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb2(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawjhtb2(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             ElseIf type = 1 Then
                 Call processxml(2, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb1(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawjhtb1(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             Else
                 Call processxml(3, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawmlittb(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawmlittb(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             End If
         Next
 
