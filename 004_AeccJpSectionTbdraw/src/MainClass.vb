@@ -772,7 +772,7 @@ Partial Public Class MainClass
     '-------------------------------------------------------------------------------
     '　線形の横断測点（横断抽出ラインと横断図）、縦断（地盤・計画）、測点間隔の取得
     '-------------------------------------------------------------------------------
-    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef val As String, ByRef cinterval As Double, ByRef interval As Double, ByRef setcam As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef pp As String, ByVal dimscale As Double, ByRef updirectory As Boolean)
+    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef stapre As String, ByRef cinterval As Double, ByRef interval As Double, ByRef hasStations As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef stajd As String, ByVal dimscale As Double, ByRef updirectory As Boolean)
         Dim aeccapp As AeccApplication = acadapp.GetInterfaceObject("AeccXUiLand.AeccApplication.7.0")
         Dim aeccdoc As AeccDocument = aeccapp.ActiveDocument
         Dim alignments As New ArrayList
@@ -830,7 +830,7 @@ Partial Public Class MainClass
                 End If
             Next
         Next
-        setcam = (dispvalarray.Count > 0)
+        hasStations = (dispvalarray.Count > 0)
     End Sub
 
     Sub drawtest(ByVal minobj As Object, ByVal maxobj As Object, ByRef acaddoc As AcadDocument)
@@ -865,15 +865,15 @@ Partial Public Class MainClass
         Dim type As Long = 0
         acaddoc = AcApplication.ActiveDocument
         Dim i As Long
-        Dim val As String = ""
+        Dim stapre As String = ""
         Dim interval As Double = 100
         Dim cinterval As Double = 20
-        Dim setcam As Boolean = False
+        Dim hasStations As Boolean = False
         Dim dispvalarray As New ArrayList
         Dim gelev As AeccProfile = Nothing
         Dim jelev As AeccProfile = Nothing
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-        Dim pp As String
+        Dim stajd As String
         Dim updirectory As Boolean
         ' The current DIMSCALE is read once here and passed both to the station lookup and to
         ' every table draw call.
@@ -883,12 +883,12 @@ Partial Public Class MainClass
             ed.WriteMessage("*ｷｬﾝｾﾙ*")
             Exit Sub
         End If
-        pp = "F3"
+        stajd = "F3"
         updirectory = False
-        ' setcam comes back False when no station data was found, and the command stops before the
-        ' option dialog.
-        Call getAlignmentSta(AcApplication, val, cinterval, interval, setcam, dispvalarray, gelev, jelev, getAlignmentName(window.filename), pp, dimscale, updirectory)
-        If setcam = False Then
+        ' hasStations comes back False when no station data was found, and the command stops before
+        ' the option dialog.
+        Call getAlignmentSta(AcApplication, stapre, cinterval, interval, hasStations, dispvalarray, gelev, jelev, getAlignmentName(window.filename), stajd, dimscale, updirectory)
+        If hasStations = False Then
             MsgBox("平面線形又は横断抽出ラインの情報が見つかりません", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "横断図数量表作成")
             Exit Sub
         End If
@@ -954,7 +954,7 @@ Partial Public Class MainClass
             Dim set2 As Boolean = False
             Dim lev1 As Double = 0
             Dim lev2 As Double = 0
-            dispvalstring = sokudenview(CDbl(dispvalarray(i)), val, interval, cinterval, pp, updirectory)
+            dispvalstring = sokudenview(CDbl(dispvalarray(i)), stapre, interval, cinterval, stajd, updirectory)
             ' valpt always gets exactly four entries here: station text, jelev height, gelev
             ' height, difference. Each missing value is an empty string, so the column positions
             ' never shift.
