@@ -1009,9 +1009,9 @@ Partial Public Class MainClass
             ' 2.2, shown as "2.200" with precision 3.
             If set1 = True And set2 = True Then
                 datum = lev2 - lev1
-                Dim the1 As Integer = 3
-                the1 = CInt(setoptlist(3))
-                dispvalstring = datum.ToString("F" + the1.ToString)
+                Dim prec3 As Integer = 3
+                prec3 = CInt(setoptlist(3))
+                dispvalstring = datum.ToString("F" + prec3.ToString)
                 valpt.Add(dispvalstring)
             Else
                 valpt.Add("")
