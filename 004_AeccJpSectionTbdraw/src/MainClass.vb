@@ -75,7 +75,7 @@ Partial Public Class MainClass
                                                 format = formatarr(5)
                                                 areastr = "F" + format.ToString()
                                             End If
-                                            vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                            vallist(valindex + idx) = area.ToString(areastr)
                                         End If
                                     End If
                                     ' For type 3, columns 1 and 3 show volume with formatarr(6) or
@@ -93,7 +93,7 @@ Partial Public Class MainClass
                                                     format = formatarr(7)
                                                     areastr = "F" + format.ToString()
                                                 End If
-                                                vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                                vallist(valindex + idx) = area.ToString(areastr)
                                             End If
                                         End If
                                     ElseIf ((type = 3) AndAlso (xmlreader.GetAttribute("area") <> "")) Then
@@ -108,7 +108,7 @@ Partial Public Class MainClass
                                                 format = formatarr(5)
                                                 areastr = "F" + format.ToString()
                                             End If
-                                            vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                            vallist(valindex + idx) = area.ToString(areastr)
                                         End If
                                     End If
                                 End If
