@@ -422,7 +422,7 @@ Partial Public Class MainClass
             ' major count. The 0.00001 tolerance rolls a station just below a multiple up to it,
             ' so 1999.999995 counts as major 2.
             Do While (kp * majorval <= Math.Abs(sta) + 0.00001)
-                kplong = System.Math.Abs(Math.Abs(sta) - CType(kp * majorval, Double))
+                kplong = System.Math.Abs(Math.Abs(sta) - kp * majorval)
                 kp = kp + 1
             Loop
 
