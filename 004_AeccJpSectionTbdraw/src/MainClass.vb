@@ -509,12 +509,12 @@ Partial Public Class MainClass
         Dim mdls As AcadModelSpace = acaddoc.ModelSpace
         ' AddPolyline takes a flat array with three coordinates per vertex, so 12 doubles give the
         ' four corners in order.
-        Dim ptsptr(11) As Double
-        ptsptr(0) = pt0(0) : ptsptr(1) = pt0(1) : ptsptr(2) = pt0(2)
-        ptsptr(3) = pt1(0) : ptsptr(4) = pt1(1) : ptsptr(5) = pt1(2)
-        ptsptr(6) = pt2(0) : ptsptr(7) = pt2(1) : ptsptr(8) = pt2(2)
-        ptsptr(9) = pt3(0) : ptsptr(10) = pt3(1) : ptsptr(11) = pt3(2)
-        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        Dim pts(11) As Double
+        pts(0) = pt0(0) : pts(1) = pt0(1) : pts(2) = pt0(2)
+        pts(3) = pt1(0) : pts(4) = pt1(1) : pts(5) = pt1(2)
+        pts(6) = pt2(0) : pts(7) = pt2(1) : pts(8) = pt2(2)
+        pts(9) = pt3(0) : pts(10) = pt3(1) : pts(11) = pt3(2)
+        Dim pl As AcadPolyline = mdls.AddPolyline(pts)
         ' Closing the polyline draws the fourth edge from pt3 back to pt0.
         pl.Closed = True
 
@@ -716,11 +716,11 @@ Partial Public Class MainClass
 
         '外形
         Dim mdls As AcadModelSpace = acaddoc.ModelSpace
-        Dim ptsptr() As Double = {origin(0), origin(1), origin(2), _
-                                  origin(0), origin(1) - Y_LENGTH * w, origin(2), _
-                                  origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2), _
-                                  origin(0) + X_LENGTH * h, origin(1), origin(2)}
-        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        Dim pts() As Double = {origin(0), origin(1), origin(2), _
+                               origin(0), origin(1) - Y_LENGTH * w, origin(2), _
+                               origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2), _
+                               origin(0) + X_LENGTH * h, origin(1), origin(2)}
+        Dim pl As AcadPolyline = mdls.AddPolyline(pts)
         pl.Closed = True
 
         '横
