@@ -772,7 +772,7 @@ Partial Public Class MainClass
     '-------------------------------------------------------------------------------
     '　線形の横断測点（横断抽出ラインと横断図）、縦断（地盤・計画）、測点間隔の取得
     '-------------------------------------------------------------------------------
-    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef stapre As String, ByRef cinterval As Double, ByRef interval As Double, ByRef hasStations As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef stajd As String, ByVal dimscale As Double, ByRef updirectory As Boolean)
+    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef stapre As String, ByRef cinterval As Double, ByRef interval As Double, ByRef hasStations As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef stajd As String, ByVal dimscale As Double, ByRef ishrdb As Boolean)
         Dim aeccapp As AeccApplication = acadapp.GetInterfaceObject("AeccXUiLand.AeccApplication.7.0")
         Dim aeccdoc As AeccDocument = aeccapp.ActiveDocument
         Dim alignments As New ArrayList
@@ -874,7 +874,7 @@ Partial Public Class MainClass
         Dim jelev As AeccProfile = Nothing
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim stajd As String
-        Dim updirectory As Boolean
+        Dim ishrdb As Boolean
         ' The current DIMSCALE is read once here and passed both to the station lookup and to
         ' every table draw call.
         dimscale = db.Dimscale
@@ -884,10 +884,10 @@ Partial Public Class MainClass
             Exit Sub
         End If
         stajd = "F3"
-        updirectory = False
+        ishrdb = False
         ' hasStations comes back False when no station data was found, and the command stops before
         ' the option dialog.
-        Call getAlignmentSta(AcApplication, stapre, cinterval, interval, hasStations, dispvalarray, gelev, jelev, getAlignmentName(window.filename), stajd, dimscale, updirectory)
+        Call getAlignmentSta(AcApplication, stapre, cinterval, interval, hasStations, dispvalarray, gelev, jelev, getAlignmentName(window.filename), stajd, dimscale, ishrdb)
         If hasStations = False Then
             MsgBox("平面線形又は横断抽出ラインの情報が見つかりません", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "横断図数量表作成")
             Exit Sub
@@ -954,7 +954,7 @@ Partial Public Class MainClass
             Dim set2 As Boolean = False
             Dim lev1 As Double = 0
             Dim lev2 As Double = 0
-            dispvalstring = sokudenview(CDbl(dispvalarray(i)), stapre, interval, cinterval, stajd, updirectory)
+            dispvalstring = sokudenview(CDbl(dispvalarray(i)), stapre, interval, cinterval, stajd, ishrdb)
             ' valpt always gets exactly four entries here: station text, jelev height, gelev
             ' height, difference. Each missing value is an empty string, so the column positions
             ' never shift.
