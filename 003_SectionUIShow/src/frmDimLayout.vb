@@ -54,7 +54,7 @@ Public Class frmDimLayout
 
         Dim MTlen As Double
         Dim MTHgt As Double
-        Dim MTwt As Double
+        Dim MTGap As Double
         Dim DimScale As Double
         Dim minpt, maxpt As Object '座標値
         minpt = Nothing
@@ -65,24 +65,24 @@ Public Class frmDimLayout
         If DimScale = 0 Then DimScale = 1
         MTHgt = acad3Ddoc.GetVariable("DIMTXT") * DimScale    'リーダーの折れ曲がり高さを文字高さとする
         MTlen = acad3Ddoc.GetVariable("DIMASZ") * DimScale      '矢印長さ
-        MTwt = acad3Ddoc.GetVariable("DIMGAP") * DimScale
+        MTGap = acad3Ddoc.GetVariable("DIMGAP") * DimScale
 
         Dim ptA(2) As Double
-        Dim CurVec As Double
+        Dim MTWidth As Double
 
         ' The text width comes from the temporary MText's bounding box. It is used only for
         ' left-side placement.
-        CurVec = maxpt(0) - minpt(0)
+        MTWidth = maxpt(0) - minpt(0)
 
 
         ' Example: DIMTXT 2.5, DIMGAP 0.625 and DIMSCALE 100 raise Y by 250 + 62.5 = 312.5.
-        ptA(1) = inInsPt(1) + (MTHgt + MTwt)
+        ptA(1) = inInsPt(1) + (MTHgt + MTGap)
 
         ' A LorR of 0 matches neither branch and leaves ptA(0) at 0.
         If LorR < 0 Then
-            ptA(0) = inInsPt(0) - (MTlen + MTwt + CurVec)
+            ptA(0) = inInsPt(0) - (MTlen + MTGap + MTWidth)
         ElseIf LorR > 0 Then
-            ptA(0) = inInsPt(0) + (MTlen + MTwt)
+            ptA(0) = inInsPt(0) + (MTlen + MTGap)
         End If
 
 
@@ -125,11 +125,11 @@ Public Class frmDimLayout
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim rwInType As String
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
-        Dim orPt As Double
+        Dim orPtOffset As Double
 
         Err.Clear()
         On Error Resume Next
@@ -142,8 +142,8 @@ Public Class frmDimLayout
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -153,9 +153,9 @@ Public Class frmDimLayout
 
         ' The GetXData arrays hold the application name at 0. Slots 1 to 3 are the point,
         ' subassembly name and offset written by drwCodes.
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPtOffset = xdataValue(3)
 
         On Error Resume Next
         centerdimpt = acadUtil.GetPoint(originPt, "寸法記入位置>") '引き出し線開始点
@@ -241,7 +241,7 @@ Public Class frmDimLayout
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         ' Here 0 takes the place of the outer offset so the reals group keeps four entries.
         val(9) = 0#
@@ -303,12 +303,12 @@ NoCalc:
         Dim centerdimpt As Object  '開始点
         Dim dimpt As Object
         Dim DimLength As Double
-        Dim orPt As Double
+        Dim orPtOffset As Double
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim pbDimflg As Boolean  '平行寸法
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
 
@@ -321,8 +321,8 @@ NoCalc:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -331,9 +331,9 @@ NoCalc:
         Loop
         ' These come from the inner text. orCode receives the subassembly name that drwCodes
         ' stored in slot 2.
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPtOffset = xdataValue(3)
 
         ' Err is not cleared after the first loop. Only a new error from this GetEntity leaves the
         ' command.
@@ -344,8 +344,8 @@ NoCalc:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText1 = acadEntity
-                acadText1.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText1.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -356,9 +356,9 @@ NoCalc:
         On Error GoTo 0
 
         ' These come from the outer text. orSlope receives its subassembly name.
-        centerdimpt = entObj(1)
-        orSlope = entObj(2)
-        orOffset = entObj(3)
+        centerdimpt = xdataValue(1)
+        orSlope = xdataValue(2)
+        orOffset = xdataValue(3)
         'lineを作り角度を取得する
         acadLine = acadModel.AddLine(originPt, centerdimpt)
         DimAng = acadLine.Angle
@@ -418,7 +418,7 @@ NoCalc:
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         val(9) = orOffset
         sector(10) = 1040
@@ -502,15 +502,15 @@ NoMtext:
         Dim centerdimpt As Object  '開始点
         Dim leaderpt As Object
         Dim slopestr As String
-        Dim orPt As Double
+        Dim orPtOffset As Double
         Dim DimScale As Double
         Dim MTHgt As Double
         Dim ptA() As Double
         Dim hAng As Double
         Dim LineAngle As Double
 
-        Dim coordSys As Object = Nothing
-        Dim entObj As Object = Nothing
+        Dim xdataType As Object = Nothing
+        Dim xdataValue As Object = Nothing
         acadEntity = Nothing
         Dim acadPoint As Object = Nothing
 
@@ -524,8 +524,8 @@ NoMtext:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText = acadEntity
-                acadText.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -533,9 +533,9 @@ NoMtext:
             End If
         Loop
 
-        originPt = entObj(1)
-        orCode = entObj(2)
-        orPt = entObj(3)
+        originPt = xdataValue(1)
+        orCode = xdataValue(2)
+        orPtOffset = xdataValue(3)
         Do
             acadUtil.GetEntity(acadEntity, acadPoint, "外側のコード文字を選択>")
             If Err.Number <> 0 Then
@@ -543,8 +543,8 @@ NoMtext:
             End If
             If acadEntity.ObjectName = "AcDbText" Then
                 acadText1 = acadEntity
-                acadText1.GetXData(gAeccJpDimCodes, coordSys, entObj)
-                If IsNothing(coordSys) Then
+                acadText1.GetXData(gAeccJpDimCodes, xdataType, xdataValue)
+                If IsNothing(xdataType) Then
                     MsgBox("コード文字が不正です。", MsgBoxStyle.Critical, gProjectName)
                 Else
                     Exit Do
@@ -552,9 +552,9 @@ NoMtext:
             End If
         Loop
 
-        centerdimpt = entObj(1)
-        orSlope = entObj(2)
-        orOffset = entObj(3)
+        centerdimpt = xdataValue(1)
+        orSlope = xdataValue(2)
+        orOffset = xdataValue(3)
         ' DimAng stays 0. It fills slot 11, where the other records keep a length.
         DimAng = 0
 
@@ -643,7 +643,7 @@ NoMtext:
         sector(7) = 1002
         val(7) = "{"
         sector(8) = 1040
-        val(8) = orPt  '値を書き込む
+        val(8) = orPtOffset  '値を書き込む
         sector(9) = 1040
         val(9) = orOffset
         sector(10) = 1040
@@ -695,15 +695,15 @@ NoMtext:
         Dim sbAsb As Autodesk.AECC.Interop.Roadway.AeccSubassembly
         Dim baseRWLink As Autodesk.AECC.Interop.Roadway.AeccRoadwayLink
         Dim acadPoint As Object = Nothing
-        Dim rwPoint, linkRwcodes, preRwcodes As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
-        Dim rwOffset, rwTempOffset As Double '現在のポイントのオフセット
-        Dim rwTempElevation As Double
+        Dim startRwcodes, linkRwcodes, endRwcodes As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
+        Dim rwOffset, rwStartOffset As Double '現在のポイントのオフセット
+        Dim rwEndOffset As Double
         Dim rwEcol As Autodesk.AECC.Interop.Roadway.AeccRoadwayPoint
         Dim rwCode As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
         Dim breakFlg As Boolean
         Dim rwCodeStr As String
 
-        Dim ElevPt(2), OffsetPt(2) As Double
+        Dim StartPt(2), EndPt(2) As Double
         Dim ptAy() As Double
         Dim prevRWPtCode As Autodesk.AECC.Interop.Roadway.AeccRoadwayCodes
 
@@ -739,35 +739,35 @@ NoMtext:
                 Next
                 If breakFlg = True Then
                     linkRwcodes = baseRWLink.RoadwayCodes
-                    ' Points 0 and 1 are taken as the link's two ends. rwTempElevation holds point
+                    ' Points 0 and 1 are taken as the link's two ends. rwEndOffset holds point
                     ' 1's offset.
-                    rwPoint = baseRWLink.Points.Item(0).RoadwayCodes
-                    rwTempOffset = baseRWLink.Points.Item(0).Offset
+                    startRwcodes = baseRWLink.Points.Item(0).RoadwayCodes
+                    rwStartOffset = baseRWLink.Points.Item(0).Offset
                     ' Offset and elevation are relative to the insertion point. Example: offset
                     ' 3.5 and elevation -0.07 at (100,50) give (103.5, 49.93).
-                    ElevPt(0) = rwTempOffset + insertPt(0)
-                    ElevPt(1) = (baseRWLink.Points.Item(0).Elevation) + insertPt(1)
-                    ElevPt(2) = 0
+                    StartPt(0) = rwStartOffset + insertPt(0)
+                    StartPt(1) = (baseRWLink.Points.Item(0).Elevation) + insertPt(1)
+                    StartPt(2) = 0
 
-                    preRwcodes = baseRWLink.Points.Item(1).RoadwayCodes
-                    rwTempElevation = baseRWLink.Points.Item(1).Offset
-                    OffsetPt(0) = rwTempElevation + insertPt(0)
-                    OffsetPt(1) = (baseRWLink.Points.Item(1).Elevation) + insertPt(1)
-                    OffsetPt(2) = 0
+                    endRwcodes = baseRWLink.Points.Item(1).RoadwayCodes
+                    rwEndOffset = baseRWLink.Points.Item(1).Offset
+                    EndPt(0) = rwEndOffset + insertPt(0)
+                    EndPt(1) = (baseRWLink.Points.Item(1).Elevation) + insertPt(1)
+                    EndPt(2) = 0
                     If prevRWPtCode Is Nothing Then
-                        drwCodes(acad3Ddoc, acadModel, ElevPt, rwPoint, rwTempOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
-                        drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        drwCodes(acad3Ddoc, acadModel, StartPt, startRwcodes, rwStartOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                     Else
                         ' When this link's start codes equal the previous link's end codes, only
                         ' the end point is drawn. This avoids stacking the same labels twice.
-                        If CompareRwCode(prevRWPtCode, rwPoint) = False Then
-                            drwCodes(acad3Ddoc, acadModel, ElevPt, rwPoint, rwTempOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
-                            drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                        If CompareRwCode(prevRWPtCode, startRwcodes) = False Then
+                            drwCodes(acad3Ddoc, acadModel, StartPt, startRwcodes, rwStartOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
+                            drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                         Else
-                            drwCodes(acad3Ddoc, acadModel, OffsetPt, preRwcodes, rwTempElevation, ACAD_COLOR.acByBlock, sbAsb.Name)
+                            drwCodes(acad3Ddoc, acadModel, EndPt, endRwcodes, rwEndOffset, ACAD_COLOR.acByBlock, sbAsb.Name)
                         End If
                     End If
-                    prevRWPtCode = preRwcodes
+                    prevRWPtCode = endRwcodes
                 End If
             Next
 

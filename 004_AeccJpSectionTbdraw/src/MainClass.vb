@@ -75,7 +75,7 @@ Partial Public Class MainClass
                                                 format = formatarr(5)
                                                 areastr = "F" + format.ToString()
                                             End If
-                                            vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                            vallist(valindex + idx) = area.ToString(areastr)
                                         End If
                                     End If
                                     ' For type 3, columns 1 and 3 show volume with formatarr(6) or
@@ -93,7 +93,7 @@ Partial Public Class MainClass
                                                     format = formatarr(7)
                                                     areastr = "F" + format.ToString()
                                                 End If
-                                                vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                                vallist(valindex + idx) = area.ToString(areastr)
                                             End If
                                         End If
                                     ElseIf ((type = 3) AndAlso (xmlreader.GetAttribute("area") <> "")) Then
@@ -108,7 +108,7 @@ Partial Public Class MainClass
                                                 format = formatarr(5)
                                                 areastr = "F" + format.ToString()
                                             End If
-                                            vallist(valindex + idx) = CType(area, Double).ToString(areastr)
+                                            vallist(valindex + idx) = area.ToString(areastr)
                                         End If
                                     End If
                                 End If
@@ -422,7 +422,7 @@ Partial Public Class MainClass
             ' major count. The 0.00001 tolerance rolls a station just below a multiple up to it,
             ' so 1999.999995 counts as major 2.
             Do While (kp * majorval <= Math.Abs(sta) + 0.00001)
-                kplong = System.Math.Abs(Math.Abs(sta) - CType(kp * majorval, Double))
+                kplong = System.Math.Abs(Math.Abs(sta) - kp * majorval)
                 kp = kp + 1
             Loop
 
@@ -509,12 +509,12 @@ Partial Public Class MainClass
         Dim mdls As AcadModelSpace = acaddoc.ModelSpace
         ' AddPolyline takes a flat array with three coordinates per vertex, so 12 doubles give the
         ' four corners in order.
-        Dim ptsptr(11) As Double
-        ptsptr(0) = pt0(0) : ptsptr(1) = pt0(1) : ptsptr(2) = pt0(2)
-        ptsptr(3) = pt1(0) : ptsptr(4) = pt1(1) : ptsptr(5) = pt1(2)
-        ptsptr(6) = pt2(0) : ptsptr(7) = pt2(1) : ptsptr(8) = pt2(2)
-        ptsptr(9) = pt3(0) : ptsptr(10) = pt3(1) : ptsptr(11) = pt3(2)
-        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        Dim pts(11) As Double
+        pts(0) = pt0(0) : pts(1) = pt0(1) : pts(2) = pt0(2)
+        pts(3) = pt1(0) : pts(4) = pt1(1) : pts(5) = pt1(2)
+        pts(6) = pt2(0) : pts(7) = pt2(1) : pts(8) = pt2(2)
+        pts(9) = pt3(0) : pts(10) = pt3(1) : pts(11) = pt3(2)
+        Dim pl As AcadPolyline = mdls.AddPolyline(pts)
         ' Closing the polyline draws the fourth edge from pt3 back to pt0.
         pl.Closed = True
 
@@ -716,11 +716,11 @@ Partial Public Class MainClass
 
         '外形
         Dim mdls As AcadModelSpace = acaddoc.ModelSpace
-        Dim ptsptr() As Double = {origin(0), origin(1), origin(2), _
-                                  origin(0), origin(1) - Y_LENGTH * w, origin(2), _
-                                  origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2), _
-                                  origin(0) + X_LENGTH * h, origin(1), origin(2)}
-        Dim pl As AcadPolyline = mdls.AddPolyline(ptsptr)
+        Dim pts() As Double = {origin(0), origin(1), origin(2), _
+                               origin(0), origin(1) - Y_LENGTH * w, origin(2), _
+                               origin(0) + X_LENGTH * h, origin(1) - Y_LENGTH * w, origin(2), _
+                               origin(0) + X_LENGTH * h, origin(1), origin(2)}
+        Dim pl As AcadPolyline = mdls.AddPolyline(pts)
         pl.Closed = True
 
         '横
@@ -772,7 +772,7 @@ Partial Public Class MainClass
     '-------------------------------------------------------------------------------
     '　線形の横断測点（横断抽出ラインと横断図）、縦断（地盤・計画）、測点間隔の取得
     '-------------------------------------------------------------------------------
-    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef val As String, ByRef cinterval As Double, ByRef interval As Double, ByRef setcam As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef pp As String, ByVal dimscale As Double, ByRef updirectory As Boolean)
+    Sub getAlignmentSta(ByVal acadapp As AcadApplication, ByRef stapre As String, ByRef cinterval As Double, ByRef interval As Double, ByRef hasStations As Boolean, ByVal dispvalarray As ArrayList, ByRef gelev As AeccProfile, ByRef jelev As AeccProfile, ByVal alignmentName As String, ByRef stajd As String, ByVal dimscale As Double, ByRef ishrdb As Boolean)
         Dim aeccapp As AeccApplication = acadapp.GetInterfaceObject("AeccXUiLand.AeccApplication.7.0")
         Dim aeccdoc As AeccDocument = aeccapp.ActiveDocument
         Dim alignments As New ArrayList
@@ -830,7 +830,7 @@ Partial Public Class MainClass
                 End If
             Next
         Next
-        setcam = (dispvalarray.Count > 0)
+        hasStations = (dispvalarray.Count > 0)
     End Sub
 
     Sub drawtest(ByVal minobj As Object, ByVal maxobj As Object, ByRef acaddoc As AcadDocument)
@@ -860,35 +860,35 @@ Partial Public Class MainClass
         Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim AcApplication As AcadApplication = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
         Dim acaddoc As AcadDocument
-        Dim orgfirstpt As Double
+        Dim dimscale As Double
         Dim window As New MainWin
         Dim type As Long = 0
         acaddoc = AcApplication.ActiveDocument
         Dim i As Long
-        Dim val As String = ""
+        Dim stapre As String = ""
         Dim interval As Double = 100
         Dim cinterval As Double = 20
-        Dim setcam As Boolean = False
+        Dim hasStations As Boolean = False
         Dim dispvalarray As New ArrayList
         Dim gelev As AeccProfile = Nothing
         Dim jelev As AeccProfile = Nothing
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-        Dim pp As String
-        Dim updirectory As Boolean
+        Dim stajd As String
+        Dim ishrdb As Boolean
         ' The current DIMSCALE is read once here and passed both to the station lookup and to
         ' every table draw call.
-        orgfirstpt = db.Dimscale
+        dimscale = db.Dimscale
         ' Cancelling any dialog exits before anything is drawn or saved.
         If Application.ShowModalDialog(window) <> Windows.Forms.DialogResult.OK Then
             ed.WriteMessage("*ｷｬﾝｾﾙ*")
             Exit Sub
         End If
-        pp = "F3"
-        updirectory = False
-        ' setcam comes back False when no station data was found, and the command stops before the
-        ' option dialog.
-        Call getAlignmentSta(AcApplication, val, cinterval, interval, setcam, dispvalarray, gelev, jelev, getAlignmentName(window.filename), pp, orgfirstpt, updirectory)
-        If setcam = False Then
+        stajd = "F3"
+        ishrdb = False
+        ' hasStations comes back False when no station data was found, and the command stops before
+        ' the option dialog.
+        Call getAlignmentSta(AcApplication, stapre, cinterval, interval, hasStations, dispvalarray, gelev, jelev, getAlignmentName(window.filename), stajd, dimscale, ishrdb)
+        If hasStations = False Then
             MsgBox("平面線形又は横断抽出ラインの情報が見つかりません", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "横断図数量表作成")
             Exit Sub
         End If
@@ -954,7 +954,7 @@ Partial Public Class MainClass
             Dim set2 As Boolean = False
             Dim lev1 As Double = 0
             Dim lev2 As Double = 0
-            dispvalstring = sokudenview(CDbl(dispvalarray(i)), val, interval, cinterval, pp, updirectory)
+            dispvalstring = sokudenview(CDbl(dispvalarray(i)), stapre, interval, cinterval, stajd, ishrdb)
             ' valpt always gets exactly four entries here: station text, jelev height, gelev
             ' height, difference. Each missing value is an empty string, so the column positions
             ' never shift.
@@ -1009,22 +1009,22 @@ Partial Public Class MainClass
             ' 2.2, shown as "2.200" with precision 3.
             If set1 = True And set2 = True Then
                 datum = lev2 - lev1
-                Dim the1 As Integer = 3
-                the1 = CInt(setoptlist(3))
-                dispvalstring = datum.ToString("F" + the1.ToString)
+                Dim prec3 As Integer = 3
+                prec3 = CInt(setoptlist(3))
+                dispvalstring = datum.ToString("F" + prec3.ToString)
                 valpt.Add(dispvalstring)
             Else
                 valpt.Add("")
             End If
             If type = 0 Then
                 Call processxml(1, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb2(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawjhtb2(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             ElseIf type = 1 Then
                 Call processxml(2, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb1(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawjhtb1(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             Else
                 Call processxml(3, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawmlittb(dispvalarray(i + 2), acaddoc, orgfirstpt, valpt)
+                Call drawmlittb(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             End If
         Next
 
