@@ -684,7 +684,7 @@ Partial Public Class MainClass
     '-------------------------------------------------------------------------------
     '　ＪＨタイプ１の数量表（切土面積３、盛土面積３）
     '-------------------------------------------------------------------------------
-    Public Sub drawjhtb2(ByVal origin As Object _
+    Public Sub drawjhtb1(ByVal origin As Object _
              , ByRef acaddoc As AcadDocument, ByVal dimscale As Double, vallist As ArrayList)
         Call drawjhtb(origin, acaddoc, 3, vallist)
     End Sub
@@ -692,7 +692,7 @@ Partial Public Class MainClass
     '-------------------------------------------------------------------------------
     '　ＪＨタイプ２の数量表（切土面積４、盛土面積４）
     '-------------------------------------------------------------------------------
-    Public Sub drawjhtb1(ByVal origin As Object _
+    Public Sub drawjhtb2(ByVal origin As Object _
              , ByRef acaddoc As AcadDocument, ByVal dimscale As Double, vallist As ArrayList)
         Call drawjhtb(origin, acaddoc, 4, vallist)
     End Sub
@@ -1018,10 +1018,10 @@ Partial Public Class MainClass
             End If
             If type = 0 Then
                 Call processxml(1, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb2(dispvalarray(i + 2), acaddoc, dimscale, valpt)
+                Call drawjhtb1(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             ElseIf type = 1 Then
                 Call processxml(2, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
-                Call drawjhtb1(dispvalarray(i + 2), acaddoc, dimscale, valpt)
+                Call drawjhtb2(dispvalarray(i + 2), acaddoc, dimscale, valpt)
             Else
                 Call processxml(3, dispvalarray(i), window.filename, htlist, valpt, setoptlist)
                 Call drawmlittb(dispvalarray(i + 2), acaddoc, dimscale, valpt)
