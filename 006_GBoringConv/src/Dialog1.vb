@@ -786,12 +786,12 @@ Public Class Dialog1
                             oCommand.SetFeatureClassName("スキーマ1:ボーリング情報_" + Mid(fInfo.Name, 1, Len(fInfo.Name) - 4))
 
 
-                            Dim iixido As Integer = 0
-                            Dim iixidomin As Integer = 0
-                            Dim iixidosyou As Double = 0
-                            Dim iyuudo As Integer = 0
-                            Dim iyuudomin As Integer = 0
-                            Dim iyuudosyou As Double = 0
+                            Dim iKeido As Integer = 0
+                            Dim iKeidoMin As Integer = 0
+                            Dim dKeidoByou As Double = 0
+                            Dim iIdo As Integer = 0
+                            Dim iIdoMin As Integer = 0
+                            Dim dIdoByou As Double = 0
 
                             For i = 0 To UBound(ElemName1)
 
@@ -862,17 +862,17 @@ Public Class Dialog1
                                             oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
                                             oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
                                             If sdfFilePath = "経度_度" Then
-                                                iixido = Val(sValue2)
+                                                iKeido = Val(sValue2)
                                             ElseIf sdfFilePath = "経度_分" Then
-                                                iixidomin = Val(sValue2)
+                                                iKeidoMin = Val(sValue2)
                                             ElseIf sdfFilePath = "経度_秒" Then
-                                                iixidosyou = Val(sValue2)
+                                                dKeidoByou = Val(sValue2)
                                             ElseIf sdfFilePath = "緯度_度" Then
-                                                iyuudo = Val(sValue2)
+                                                iIdo = Val(sValue2)
                                             ElseIf sdfFilePath = "緯度_分" Then
-                                                iyuudomin = Val(sValue2)
+                                                iIdoMin = Val(sValue2)
                                             ElseIf sdfFilePath = "緯度_秒" Then
-                                                iyuudosyou = Val(sValue2)
+                                                dIdoByou = Val(sValue2)
                                             End If
                                         End If
                                     ElseIf sType = "1" Then
@@ -894,12 +894,12 @@ Public Class Dialog1
                             ' and is also used for the point geometry. A False result ends the
                             ' whole update with False, and records inserted before it remain in
                             ' the file.
-                            dValue.Degree = iyuudo
-                            dValue.Minute = iyuudomin
-                            dValue.Second = iyuudosyou
-                            dValue1.Degree = iixido
-                            dValue1.Minute = iixidomin
-                            dValue1.Second = iixidosyou
+                            dValue.Degree = iIdo
+                            dValue.Minute = iIdoMin
+                            dValue.Second = dIdoByou
+                            dValue1.Degree = iKeido
+                            dValue1.Minute = iKeidoMin
+                            dValue1.Second = dKeidoByou
 
                             ' The call is late-bound on Object, so it is resolved at run time.
                             Dim Transform1 As Object = New GBoringConv.Utility.Transformer
