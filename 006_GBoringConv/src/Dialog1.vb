@@ -682,9 +682,8 @@ Public Class Dialog1
         Dim bReturn As Boolean
         Dim fInfo As System.IO.FileInfo
         Dim i As Integer
-        Dim iZaishoku As Integer
-        Dim iSinZaishoku As Integer
-        Dim sZaishoku As String
+        Dim iPicCount As Integer
+        Dim iPic As Integer
 
         Try
             bReturn = False
@@ -827,12 +826,12 @@ Public Class Dialog1
                                     oValue = New OSGeo.FDO.Expression.Int32Value(IdNo)
                                     oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
                                 ElseIf sdfFilePath = "コア写真枚数" Then
-                                    iZaishoku = 0
-                                    For iSinZaishoku = 0 To UBound(COREPIC)
-                                        If COREPIC(iSinZaishoku) = Val(ElemName1(12, 2)) Then iZaishoku += 1
+                                    iPicCount = 0
+                                    For iPic = 0 To UBound(COREPIC)
+                                        If COREPIC(iPic) = Val(ElemName1(12, 2)) Then iPicCount += 1
                                     Next
                                     Dim oValue As OSGeo.FDO.Expression.Int32Value
-                                    oValue = New OSGeo.FDO.Expression.Int32Value(iZaishoku)
+                                    oValue = New OSGeo.FDO.Expression.Int32Value(iPicCount)
                                     oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
                                 Else
                                     If sdfFilePath = "ジオメトリ" Then Continue For
@@ -942,7 +941,6 @@ Public Class Dialog1
                     End If
 
                     '電子納品情報の追加
-                    sZaishoku = ""
                     If DataGridView2.Rows(iCount).Cells(2).Value = "1/1" Then
                         ElemName2(4, 2) = DataGridView2.Rows(iCount).Cells(3).Value
                     Else
