@@ -684,6 +684,7 @@ Public Class Dialog1
         Dim i As Integer
         Dim iPicCount As Integer
         Dim iPic As Integer
+        Dim sPropName As String
 
         Try
             bReturn = False
@@ -773,9 +774,7 @@ Public Class Dialog1
 
                         End If
 
-                        ' From here on, sdfFilePath holds the current property name; the file
-                        ' itself is still addressed through fInfo.
-                        sdfFilePath = ""
+                        sPropName = ""
                         Do While XmlRead(Xmlreader)
                             '追加を行う
                             ' フィーチャーコネクション作成
@@ -798,45 +797,45 @@ Public Class Dialog1
                                 If ElemName1(i, 0) = "東座標" Then Continue For
                                 If ElemName1(i, 0) = "北座標" Then Continue For
 
-                                sdfFilePath = ElemName1(i, 0)
+                                sPropName = ElemName1(i, 0)
 
                                 Dim sValue2 As String = ""
                                 ' Project fields come from INDEX_D.xml, so every borehole of one
                                 ' delivery gets the same values.
-                                If sdfFilePath = "業務名称" Then
+                                If sPropName = "業務名称" Then
                                     sValue2 = ElemName2(1, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "業務略称" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "業務略称" Then
                                     sValue2 = ElemName2(2, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "受注者名" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "受注者名" Then
                                     sValue2 = ElemName2(3, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "電子納品情報ID" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "電子納品情報ID" Then
                                     Dim oValue As OSGeo.FDO.Expression.Int32Value
                                     oValue = New OSGeo.FDO.Expression.Int32Value(IdNo)
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "コア写真枚数" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "コア写真枚数" Then
                                     iPicCount = 0
                                     For iPic = 0 To UBound(COREPIC)
                                         If COREPIC(iPic) = Val(ElemName1(12, 2)) Then iPicCount += 1
                                     Next
                                     Dim oValue As OSGeo.FDO.Expression.Int32Value
                                     oValue = New OSGeo.FDO.Expression.Int32Value(iPicCount)
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                 Else
-                                    If sdfFilePath = "ジオメトリ" Then Continue For
-                                    If sdfFilePath = "東座標" Then Continue For
-                                    If sdfFilePath = "北座標" Then Continue For
+                                    If sPropName = "ジオメトリ" Then Continue For
+                                    If sPropName = "東座標" Then Continue For
+                                    If sPropName = "北座標" Then Continue For
                                     sValue2 = ElemName1(i, 2)
 
                                     Dim sType As String = ElemName1(i, 1)
@@ -845,32 +844,32 @@ Public Class Dialog1
                                         ' empty, as 新測地系. The raw code also goes to iZone for the
                                         ' transform, and Val gives 0 for empty or non-numeric
                                         ' text.
-                                        If sdfFilePath = "測地系" Then
+                                        If sPropName = "測地系" Then
                                             If sValue2 = "0" Then
                                                 Dim oValue As OSGeo.FDO.Expression.StringValue
                                                 oValue = New OSGeo.FDO.Expression.StringValue("旧測地系")
-                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                             Else
                                                 Dim oValue As OSGeo.FDO.Expression.StringValue
                                                 oValue = New OSGeo.FDO.Expression.StringValue("新測地系")
-                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                             End If
                                             iZone = Val(sValue2)
                                         Else
                                             Dim oValue As OSGeo.FDO.Expression.StringValue
                                             oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
-                                            oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                            If sdfFilePath = "経度_度" Then
+                                            oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                            If sPropName = "経度_度" Then
                                                 iKeido = Val(sValue2)
-                                            ElseIf sdfFilePath = "経度_分" Then
+                                            ElseIf sPropName = "経度_分" Then
                                                 iKeidoMin = Val(sValue2)
-                                            ElseIf sdfFilePath = "経度_秒" Then
+                                            ElseIf sPropName = "経度_秒" Then
                                                 dKeidoByou = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_度" Then
+                                            ElseIf sPropName = "緯度_度" Then
                                                 iIdo = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_分" Then
+                                            ElseIf sPropName = "緯度_分" Then
                                                 iIdoMin = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_秒" Then
+                                            ElseIf sPropName = "緯度_秒" Then
                                                 dIdoByou = Val(sValue2)
                                             End If
                                         End If
@@ -879,11 +878,11 @@ Public Class Dialog1
                                         ' Val gives 0 for non-numeric text. A value outside Int32
                                         ' range throws, and the update returns False.
                                         oValue = New OSGeo.FDO.Expression.Int32Value(Val(sValue2))
-                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                     ElseIf sType = "2" Then
                                         Dim oValue As OSGeo.FDO.Expression.DoubleValue
                                         oValue = New OSGeo.FDO.Expression.DoubleValue(Val(sValue2))
-                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                     End If
                                 End If
                             Next
@@ -968,14 +967,14 @@ Public Class Dialog1
                     ' プロパティ設定
                     For i = 0 To UBound(ElemName2)
                         If Not ElemName2(i, 1) = "2" Then
-                            sdfFilePath = ElemName2(i, 0)
+                            sPropName = ElemName2(i, 0)
 
                             Dim sValue2 As String = ElemName2(i, 2)
 
                             Dim oValue As OSGeo.FDO.Expression.StringValue
                             oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                            oCommand1.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                            oCommand1.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                         End If
                     Next
 
