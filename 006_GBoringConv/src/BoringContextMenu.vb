@@ -483,7 +483,7 @@ Public Class BoringContextMenu
 		Dim acDocLock As DocumentLock = acDoc.LockDocument()
 		Try
 			Dim acCurrentMap As AcMapMap = AcMapMap.GetCurrentMap
-			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(CShort(OSGeo.MapGuide.MgServiceType.FeatureService)), MgFeatureService)
+			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService), MgFeatureService)
 
 			Dim mgLayers As MgLayerCollection = acCurrentMap.GetLayers
 
@@ -591,7 +591,7 @@ Public Class BoringContextMenu
 		Dim path As String = ""
 		Try
 			Dim acCurrentMap As AcMapMap = AcMapMap.GetCurrentMap
-			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(CShort(OSGeo.MapGuide.MgServiceType.FeatureService)), MgFeatureService)
+			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService), MgFeatureService)
 
 			Dim mgLayers As MgLayerCollection = acCurrentMap.GetLayers
 

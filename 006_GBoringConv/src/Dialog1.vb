@@ -927,7 +927,7 @@ Public Class Dialog1
                             Dim geometryPoint As OSGeo.FDO.Geometry.IPoint
                             Dim geometryValue As OSGeo.FDO.Expression.GeometryValue
 
-                            geometryPosition = (CType(geometryFactory, OSGeo.FDO.Geometry.GeometryFactoryAbstract)).CreatePositionXY(pos1.X, pos1.Y)
+                            geometryPosition = geometryFactory.CreatePositionXY(pos1.X, pos1.Y)
                             geometryPoint = geometryFactory.CreatePoint(geometryPosition)
 
                             geometryValue = New OSGeo.FDO.Expression.GeometryValue(geometryFactory.GetFgf(geometryPoint))
