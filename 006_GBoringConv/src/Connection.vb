@@ -367,7 +367,7 @@ Public Module Connection
            ' and then advances that kind's counter, so successive layers of one kind get
            ' different colours for the session.
            Select Case geometricType
-               Case 1 'FdoGeometricType_Point
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Point
                    color = _pointColor
                    _pointColor += _delta
                    ' The Or forces the top byte back to FF, so the stored value stays negative
@@ -376,18 +376,18 @@ Public Module Connection
                    ' 0x002074A7, which the Or turns into 0xFF2074A7.
                    _pointColor = _pointColor Or &HFF000000
 
-               Case 2 'FdoGeometricType_Curve
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Curve
                    color = _curveColor
                    _curveColor += _delta
                    _curveColor = _curveColor Or &HFF000000
 
-               Case 4 'FdoGeometricType_Surface
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Surface
                    color = _polygonColor
                    _polygonColor += _delta
                    _polygonColor = _polygonColor Or &HFF000000
 
                ' For a solid (8) color stays 0, which the masking below turns into "A0000000".
-               Case 8 'FdoGeometricType_Solid
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Solid
                    Debugger.Break()
 
                Case Else
@@ -409,16 +409,16 @@ Public Module Connection
            Dim vectorLayerDef As LayerDefinition.VectorLayerDefinitionType = Nothing
 
            Select Case geometricType
-               Case 1
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Point
                    'FdoGeometricType_Point:
                    vectorLayerDef = MakeDefaultStyleForPoint(defaultColor)
-               Case 2
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Curve
                    'FdoGeometricType_Curve:
                    vectorLayerDef = MakeDefaultStyleForCurve(defaultColor)
-               Case 4
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Surface
                    'FdoGeometricType_Surface:
                    vectorLayerDef = MakeDefaultStyleForSurface(defaultColor)
-               Case 8
+               Case OSGeo.FDO.Common.GeometricType.GeometricType_Solid
                    'FdoGeometricType_Solid:
                    Debugger.Break()
                    vectorLayerDef = MakeDefaultStyleForMultiGeometry(defaultColor)
