@@ -477,7 +477,7 @@ Public Class BoringContextMenu
 
 
 	''' 選択中フィーチャのプロパティ値取得
-	Private Function GetActiveFeatureProperty(iMode As Integer, ByRef id As Integer, ByRef sProp As String, Optional ByRef sClassCode As String = "", Optional ByRef sProp1 As Integer = -1) As Boolean
+	Private Function GetActiveFeatureProperty(iMode As Integer, ByRef id As Integer, ByRef sProp As String, Optional ByRef sClassCode As String = "", Optional ByRef iSeqNo As Integer = -1) As Boolean
 
 		Dim acDoc As adsk.Document = adsk.Application.DocumentManager.MdiActiveDocument
 		Dim acDocLock As DocumentLock = acDoc.LockDocument()
@@ -553,7 +553,7 @@ Public Class BoringContextMenu
 				Try
 					While featureReader.ReadNext()
 						'ボーリング連番を取る
-						If strTemp.Contains(BoringInfo(0)) Then sProp1 = featureReader.GetInt32(BoringInfo(0))
+						If strTemp.Contains(BoringInfo(0)) Then iSeqNo = featureReader.GetInt32(BoringInfo(0))
 						'電子納品情報のidを取る
 						If strTemp.Contains(BoringInfo(1)) Then id = featureReader.GetInt32(BoringInfo(1))
 
