@@ -501,7 +501,7 @@ Public Module Set_BaseMap
                              "緯度_度", _
                              "緯度_分", _
                              "緯度_秒"}
-        Dim skeykoutetudo() As String = New String(sMapKey.Length - 1) {}
+        Dim sMapValue() As String = New String(sMapKey.Length - 1) {}
 
 
         sPNGicon = "Boring_icon.png"
@@ -575,7 +575,7 @@ Public Module Set_BaseMap
             Dim filter As String
             Dim oResId As MgResourceIdentifier
             Dim sBoringname As String()
-            Dim sBoringlayname() As String
+            Dim sBoringlogname() As String
             Dim sparaPath() As String
             Dim dpGeom(,) As Double
             ' Integer position counter
@@ -585,7 +585,7 @@ Public Module Set_BaseMap
 
             ReDim sparaPath(0)
             ReDim sBoringname(0)
-            ReDim sBoringlayname(0)
+            ReDim sBoringlogname(0)
             ReDim dpGeom(1, 0)
 
             For iLp = 0 To LayerNames.Count - 1
@@ -612,14 +612,14 @@ Public Module Set_BaseMap
                     While oFeatureReader.ReadNext()
                         For jLp = 0 To sMapKey.Length - 1
                             If (propertyNames.Contains(sMapKey(jLp))) Then
-                                skeykoutetudo(jLp) = oFeatureReader.GetString(sMapKey(jLp))
+                                sMapValue(jLp) = oFeatureReader.GetString(sMapKey(jLp))
                             End If
                         Next jLp
 
                         i = i + 1
                         ReDim Preserve sparaPath(i)
                         ReDim Preserve sBoringname(i)
-                        ReDim Preserve sBoringlayname(i)
+                        ReDim Preserve sBoringlogname(i)
                         ' ReDim Preserve can grow only the last dimension, which is why geometry is
                         ' held as (coordinate, feature) rather than (feature, coordinate).
                         ReDim Preserve dpGeom(1, i)
@@ -634,12 +634,12 @@ Public Module Set_BaseMap
                             sBoringname(i) = oFeatureReader.GetString(sBLName)
                         End If
                         If propertyNames.Contains(sEName) Then
-                            sBoringlayname(i) = oFeatureReader.GetString(sEName)
+                            sBoringlogname(i) = oFeatureReader.GetString(sEName)
                         End If
                         ' Row 0 holds longitude (keys 0..2) and row 1 latitude (keys 3..5), the order
                         ' that KML coordinates use.
-                        dpGeom(0, i) = CDbl(skeykoutetudo(0)) + CDbl(skeykoutetudo(1)) / 60 + CDbl(skeykoutetudo(2)) / 60 / 60
-                        dpGeom(1, i) = CDbl(skeykoutetudo(3)) + CDbl(skeykoutetudo(4)) / 60 + CDbl(skeykoutetudo(5)) / 60 / 60
+                        dpGeom(0, i) = CDbl(sMapValue(0)) + CDbl(sMapValue(1)) / 60 + CDbl(sMapValue(2)) / 60 / 60
+                        dpGeom(1, i) = CDbl(sMapValue(3)) + CDbl(sMapValue(4)) / 60 + CDbl(sMapValue(5)) / 60 / 60
                         ' ボーリング名称からPath部分の取得する
                         sparaPath(i) = GetFilePath(LayerNames(iLp).Replace("ボーリング情報", ""), iBoringid)
                     End While
@@ -650,7 +650,7 @@ Public Module Set_BaseMap
 
             ' KMLファイルの出力
             Dim SWrite As New StreamWriter(New FileStream(skmlname, FileMode.Create))
-            Publish_KML(bbaseFileExist, skmlname, sPNGicon, sPNG01, sparaPath, sBoringname, sBoringlayname, dpGeom, SWrite)
+            Publish_KML(bbaseFileExist, skmlname, sPNGicon, sPNG01, sparaPath, sBoringname, sBoringlogname, dpGeom, SWrite)
             SWrite.Close()
             System.Threading.Thread.Sleep(500) ' Sleep 500 Mili 秒
 
@@ -874,7 +874,7 @@ Public Module Set_BaseMap
             Dim skento() As String
             If sPath.Contains(",") Then
                 skento = sPath.Split(","c)
-                Dim slayer As String = vbCrLf
+                Dim sNotFound As String = vbCrLf
                 For iLoop As Integer = 0 To skento.Length - 1
                     If IO.File.Exists(skento(iLoop)) Then
                         If Not bOpen = False Then
@@ -882,10 +882,10 @@ Public Module Set_BaseMap
                         End If
                         Return True
                     Else
-                        slayer = slayer & skento(iLoop) & vbCrLf
+                        sNotFound = sNotFound & skento(iLoop) & vbCrLf
                     End If
                 Next iLoop
-                MsgBox("ファイルが見つかりません。" & slayer, MsgBoxStyle.Exclamation, "ファイルエラー")
+                MsgBox("ファイルが見つかりません。" & sNotFound, MsgBoxStyle.Exclamation, "ファイルエラー")
                 Return False
             Else
                 If IO.File.Exists(sPath) Then
