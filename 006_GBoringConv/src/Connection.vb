@@ -61,8 +61,8 @@ Public Module Connection
 
            featureBytes = StringToBytes(featureSourceXml)
            Dim mfCoreBuff As MgByteSource = New MgByteSource(featureBytes, featureBytes.Length)
-           Dim featService As MgResourceService = CType(Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(MgServiceType.ResourceService), MgResourceService)
-           featService.SetResource(featureSourceId, mfCoreBuff.GetReader, Nothing)
+           Dim resourceService As MgResourceService = CType(Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(MgServiceType.ResourceService), MgResourceService)
+           resourceService.SetResource(featureSourceId, mfCoreBuff.GetReader, Nothing)
 
            Return featureSourceId
        End Function
