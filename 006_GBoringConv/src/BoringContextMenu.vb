@@ -477,13 +477,13 @@ Public Class BoringContextMenu
 
 
 	''' 選択中フィーチャのプロパティ値取得
-	Private Function GetActiveFeatureProperty(iMode As Integer, ByRef id As Integer, ByRef sProp As String, Optional ByRef sClassCode As String = "", Optional ByRef sProp1 As Integer = -1) As Boolean
+	Private Function GetActiveFeatureProperty(iMode As Integer, ByRef id As Integer, ByRef sProp As String, Optional ByRef sClassCode As String = "", Optional ByRef iSeqNo As Integer = -1) As Boolean
 
 		Dim acDoc As adsk.Document = adsk.Application.DocumentManager.MdiActiveDocument
 		Dim acDocLock As DocumentLock = acDoc.LockDocument()
 		Try
 			Dim acCurrentMap As AcMapMap = AcMapMap.GetCurrentMap
-			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(CShort(OSGeo.MapGuide.MgServiceType.FeatureService)), MgFeatureService)
+			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService), MgFeatureService)
 
 			Dim mgLayers As MgLayerCollection = acCurrentMap.GetLayers
 
@@ -553,7 +553,7 @@ Public Class BoringContextMenu
 				Try
 					While featureReader.ReadNext()
 						'ボーリング連番を取る
-						If strTemp.Contains(BoringInfo(0)) Then sProp1 = featureReader.GetInt32(BoringInfo(0))
+						If strTemp.Contains(BoringInfo(0)) Then iSeqNo = featureReader.GetInt32(BoringInfo(0))
 						'電子納品情報のidを取る
 						If strTemp.Contains(BoringInfo(1)) Then id = featureReader.GetInt32(BoringInfo(1))
 
@@ -591,7 +591,7 @@ Public Class BoringContextMenu
 		Dim path As String = ""
 		Try
 			Dim acCurrentMap As AcMapMap = AcMapMap.GetCurrentMap
-			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(CShort(OSGeo.MapGuide.MgServiceType.FeatureService)), MgFeatureService)
+			Dim m_FSvc As MgFeatureService = CType(AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService), MgFeatureService)
 
 			Dim mgLayers As MgLayerCollection = acCurrentMap.GetLayers
 

@@ -682,9 +682,9 @@ Public Class Dialog1
         Dim bReturn As Boolean
         Dim fInfo As System.IO.FileInfo
         Dim i As Integer
-        Dim iZaishoku As Integer
-        Dim iSinZaishoku As Integer
-        Dim sZaishoku As String
+        Dim iPicCount As Integer
+        Dim iPic As Integer
+        Dim sPropName As String
 
         Try
             bReturn = False
@@ -774,9 +774,7 @@ Public Class Dialog1
 
                         End If
 
-                        ' From here on, sdfFilePath holds the current property name; the file
-                        ' itself is still addressed through fInfo.
-                        sdfFilePath = ""
+                        sPropName = ""
                         Do While XmlRead(Xmlreader)
                             '追加を行う
                             ' フィーチャーコネクション作成
@@ -786,12 +784,12 @@ Public Class Dialog1
                             oCommand.SetFeatureClassName("スキーマ1:ボーリング情報_" + Mid(fInfo.Name, 1, Len(fInfo.Name) - 4))
 
 
-                            Dim iixido As Integer = 0
-                            Dim iixidomin As Integer = 0
-                            Dim iixidosyou As Double = 0
-                            Dim iyuudo As Integer = 0
-                            Dim iyuudomin As Integer = 0
-                            Dim iyuudosyou As Double = 0
+                            Dim iKeido As Integer = 0
+                            Dim iKeidoMin As Integer = 0
+                            Dim dKeidoByou As Double = 0
+                            Dim iIdo As Integer = 0
+                            Dim iIdoMin As Integer = 0
+                            Dim dIdoByou As Double = 0
 
                             For i = 0 To UBound(ElemName1)
 
@@ -799,45 +797,45 @@ Public Class Dialog1
                                 If ElemName1(i, 0) = "東座標" Then Continue For
                                 If ElemName1(i, 0) = "北座標" Then Continue For
 
-                                sdfFilePath = ElemName1(i, 0)
+                                sPropName = ElemName1(i, 0)
 
                                 Dim sValue2 As String = ""
                                 ' Project fields come from INDEX_D.xml, so every borehole of one
                                 ' delivery gets the same values.
-                                If sdfFilePath = "業務名称" Then
+                                If sPropName = "業務名称" Then
                                     sValue2 = ElemName2(1, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "業務略称" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "業務略称" Then
                                     sValue2 = ElemName2(2, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "受注者名" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "受注者名" Then
                                     sValue2 = ElemName2(3, 2)
                                     Dim oValue As OSGeo.FDO.Expression.StringValue
                                     oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "電子納品情報ID" Then
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "電子納品情報ID" Then
                                     Dim oValue As OSGeo.FDO.Expression.Int32Value
                                     oValue = New OSGeo.FDO.Expression.Int32Value(IdNo)
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                ElseIf sdfFilePath = "コア写真枚数" Then
-                                    iZaishoku = 0
-                                    For iSinZaishoku = 0 To UBound(COREPIC)
-                                        If COREPIC(iSinZaishoku) = Val(ElemName1(12, 2)) Then iZaishoku += 1
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                ElseIf sPropName = "コア写真枚数" Then
+                                    iPicCount = 0
+                                    For iPic = 0 To UBound(COREPIC)
+                                        If COREPIC(iPic) = Val(ElemName1(12, 2)) Then iPicCount += 1
                                     Next
                                     Dim oValue As OSGeo.FDO.Expression.Int32Value
-                                    oValue = New OSGeo.FDO.Expression.Int32Value(iZaishoku)
-                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                    oValue = New OSGeo.FDO.Expression.Int32Value(iPicCount)
+                                    oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                 Else
-                                    If sdfFilePath = "ジオメトリ" Then Continue For
-                                    If sdfFilePath = "東座標" Then Continue For
-                                    If sdfFilePath = "北座標" Then Continue For
+                                    If sPropName = "ジオメトリ" Then Continue For
+                                    If sPropName = "東座標" Then Continue For
+                                    If sPropName = "北座標" Then Continue For
                                     sValue2 = ElemName1(i, 2)
 
                                     Dim sType As String = ElemName1(i, 1)
@@ -846,33 +844,33 @@ Public Class Dialog1
                                         ' empty, as 新測地系. The raw code also goes to iZone for the
                                         ' transform, and Val gives 0 for empty or non-numeric
                                         ' text.
-                                        If sdfFilePath = "測地系" Then
+                                        If sPropName = "測地系" Then
                                             If sValue2 = "0" Then
                                                 Dim oValue As OSGeo.FDO.Expression.StringValue
                                                 oValue = New OSGeo.FDO.Expression.StringValue("旧測地系")
-                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                             Else
                                                 Dim oValue As OSGeo.FDO.Expression.StringValue
                                                 oValue = New OSGeo.FDO.Expression.StringValue("新測地系")
-                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                                oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                             End If
                                             iZone = Val(sValue2)
                                         Else
                                             Dim oValue As OSGeo.FDO.Expression.StringValue
                                             oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
-                                            oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
-                                            If sdfFilePath = "経度_度" Then
-                                                iixido = Val(sValue2)
-                                            ElseIf sdfFilePath = "経度_分" Then
-                                                iixidomin = Val(sValue2)
-                                            ElseIf sdfFilePath = "経度_秒" Then
-                                                iixidosyou = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_度" Then
-                                                iyuudo = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_分" Then
-                                                iyuudomin = Val(sValue2)
-                                            ElseIf sdfFilePath = "緯度_秒" Then
-                                                iyuudosyou = Val(sValue2)
+                                            oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
+                                            If sPropName = "経度_度" Then
+                                                iKeido = Val(sValue2)
+                                            ElseIf sPropName = "経度_分" Then
+                                                iKeidoMin = Val(sValue2)
+                                            ElseIf sPropName = "経度_秒" Then
+                                                dKeidoByou = Val(sValue2)
+                                            ElseIf sPropName = "緯度_度" Then
+                                                iIdo = Val(sValue2)
+                                            ElseIf sPropName = "緯度_分" Then
+                                                iIdoMin = Val(sValue2)
+                                            ElseIf sPropName = "緯度_秒" Then
+                                                dIdoByou = Val(sValue2)
                                             End If
                                         End If
                                     ElseIf sType = "1" Then
@@ -880,11 +878,11 @@ Public Class Dialog1
                                         ' Val gives 0 for non-numeric text. A value outside Int32
                                         ' range throws, and the update returns False.
                                         oValue = New OSGeo.FDO.Expression.Int32Value(Val(sValue2))
-                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                     ElseIf sType = "2" Then
                                         Dim oValue As OSGeo.FDO.Expression.DoubleValue
                                         oValue = New OSGeo.FDO.Expression.DoubleValue(Val(sValue2))
-                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                                        oCommand.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                                     End If
                                 End If
                             Next
@@ -894,12 +892,12 @@ Public Class Dialog1
                             ' and is also used for the point geometry. A False result ends the
                             ' whole update with False, and records inserted before it remain in
                             ' the file.
-                            dValue.Degree = iyuudo
-                            dValue.Minute = iyuudomin
-                            dValue.Second = iyuudosyou
-                            dValue1.Degree = iixido
-                            dValue1.Minute = iixidomin
-                            dValue1.Second = iixidosyou
+                            dValue.Degree = iIdo
+                            dValue.Minute = iIdoMin
+                            dValue.Second = dIdoByou
+                            dValue1.Degree = iKeido
+                            dValue1.Minute = iKeidoMin
+                            dValue1.Second = dKeidoByou
 
                             ' The call is late-bound on Object, so it is resolved at run time.
                             Dim Transform1 As Object = New GBoringConv.Utility.Transformer
@@ -929,7 +927,7 @@ Public Class Dialog1
                             Dim geometryPoint As OSGeo.FDO.Geometry.IPoint
                             Dim geometryValue As OSGeo.FDO.Expression.GeometryValue
 
-                            geometryPosition = (CType(geometryFactory, OSGeo.FDO.Geometry.GeometryFactoryAbstract)).CreatePositionXY(pos1.X, pos1.Y)
+                            geometryPosition = geometryFactory.CreatePositionXY(pos1.X, pos1.Y)
                             geometryPoint = geometryFactory.CreatePoint(geometryPosition)
 
                             geometryValue = New OSGeo.FDO.Expression.GeometryValue(geometryFactory.GetFgf(geometryPoint))
@@ -942,7 +940,6 @@ Public Class Dialog1
                     End If
 
                     '電子納品情報の追加
-                    sZaishoku = ""
                     If DataGridView2.Rows(iCount).Cells(2).Value = "1/1" Then
                         ElemName2(4, 2) = DataGridView2.Rows(iCount).Cells(3).Value
                     Else
@@ -970,14 +967,14 @@ Public Class Dialog1
                     ' プロパティ設定
                     For i = 0 To UBound(ElemName2)
                         If Not ElemName2(i, 1) = "2" Then
-                            sdfFilePath = ElemName2(i, 0)
+                            sPropName = ElemName2(i, 0)
 
                             Dim sValue2 As String = ElemName2(i, 2)
 
                             Dim oValue As OSGeo.FDO.Expression.StringValue
                             oValue = New OSGeo.FDO.Expression.StringValue(sValue2)
 
-                            oCommand1.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sdfFilePath, oValue))
+                            oCommand1.PropertyValues.Add(New OSGeo.FDO.Commands.PropertyValue(sPropName, oValue))
                         End If
                     Next
 
